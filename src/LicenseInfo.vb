@@ -82,3 +82,21 @@ Public Class LicenseInfo
         End Get
     End Property
 End Class
+
+Public Enum LicenseType
+    Periodic = 1
+    Definitive = 2
+End Enum
+
+Public Enum LicenseStatus
+    NotActivated
+    Valid
+    GracePeriod
+    Expired
+    Revoked
+    MachineMismatch
+    InvalidKey
+    ClockFraud
+    ' LicenseCrypto's name for a licence that checks out: the same status as Valid.
+    Active = Valid
+End Enum
