@@ -49,6 +49,10 @@ Module DBConfig
         Return LocalDB.ExecDataTable(sql, parameters)
     End Function
 
+    Public Function ExecDataTable(sql As String, ParamArray parameters As SqliteParameter()) As DataTable
+        Return LocalDB.ExecDataTable(sql, parameters)
+    End Function
+
     Public Function ExecNonQueryWithRetry(sql As String,
                                           Optional parameters As IEnumerable(Of SqliteParameter) = Nothing,
                                           Optional maxRetries As Integer = 3) As Integer

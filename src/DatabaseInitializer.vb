@@ -175,7 +175,7 @@ Public Module DatabaseInitializer
                 ' second run finds nothing to match. On a database created in this same call,
                 ' CreateSchema only creates factures and paiements afterwards, with the older
                 ' CHECK text, so their rewrite happens on the next call to Initialize.
-                For Each p In patterns
+                For Each pat In patterns
                     ' LIKE acts only as a filter. It ignores ASCII case and treats _ as a
                     ' wildcard, while REPLACE matches byte for byte, so a row that passes LIKE
                     ' without holding the exact text is written back unchanged. A stored statement
@@ -186,9 +186,9 @@ Public Module DatabaseInitializer
                         "AND sql LIKE '%' || @old || '%'", cn)
                         ' The same text is bound for the LIKE pattern and for REPLACE, so both
                         ' look for one string.
-                        cmd.Parameters.AddWithValue("@old", p.oldSql)
-                        cmd.Parameters.AddWithValue("@new", p.newSql)
-                        cmd.Parameters.AddWithValue("@tbl", p.tbl)
+                        cmd.Parameters.AddWithValue("@old", pat.oldSql)
+                        cmd.Parameters.AddWithValue("@new", pat.newSql)
+                        cmd.Parameters.AddWithValue("@tbl", pat.tbl)
                         ' The returned count of changed rows is discarded; zero is normal for a
                         ' table already migrated or absent.
                         cmd.ExecuteNonQuery()

@@ -32,7 +32,7 @@ Public Module DbCrypto
             'Nouvelle installation / migration : génère une clé CSPRNG et la scelle via DPAPI
             If Not IO.Directory.Exists(dataDir) Then IO.Directory.CreateDirectory(dataDir)
             Dim rawKey(31) As Byte
-            Security.Cryptography.RandomNumberGenerator.Fill(rawKey)
+            Security.Cryptography.RandomNumberGenerator.Create().GetBytes(rawKey)
             Dim sealedKey = ProtectedData.Protect(rawKey, APP_ENTROPY, DataProtectionScope.LocalMachine)
             IO.File.WriteAllBytes(keyPath, sealedKey)
             _cachedKey = BytesToHex(rawKey)

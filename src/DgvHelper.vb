@@ -3,6 +3,9 @@ Imports System.Windows.Forms
 
 Public Module DgvHelper
 
+    ''' <summary>Texte sombre du thème clair.</summary>
+    Public ReadOnly BTextDark As Color = Color.FromArgb(30, 40, 60)
+
     ''' <summary>
     ''' Applique un style propre à un DataGridView (look "thème clair").
     ''' </summary>

@@ -84,7 +84,7 @@ Partial Class FrmActivation
         txtKey.Font          = New Font("Courier New", 11, FontStyle.Bold)
         txtKey.CharacterCasing = CharacterCasing.Upper
         txtKey.MaxLength     = 32
-        txtKey.PlaceholderText = "GBTQ-XXXXX-XXXXX-XXXXX-XXXXX  /  AM-XXXXX-XXXXX-XXXXX-XXXXX"
+        txtKey.AccessibleDescription = "GBTQ-XXXXX-XXXXX-XXXXX-XXXXX  /  AM-XXXXX-XXXXX-XXXXX-XXXXX"
         AddHandler txtKey.TextChanged, AddressOf TxtKey_TextChanged
 
         btnPaste             = New Button()
@@ -117,7 +117,7 @@ Partial Class FrmActivation
         txtCustomerName              = New TextBox()
         txtCustomerName.Location     = New Point(164, 25)
         txtCustomerName.Size         = New Size(332, 26)
-        txtCustomerName.PlaceholderText = "Ex : SARL Ma Boutique"
+        txtCustomerName.AccessibleDescription = "Ex : SARL Ma Boutique"
 
         grpCustomer.Controls.AddRange({lblNameHint, txtCustomerName})
         Controls.Add(grpCustomer)

@@ -80,11 +80,11 @@ Public Class FrmAdminLicense
         })
 
         Dim lblUrl = New Label With {.Text = "URL Serveur LWS :", .Font = New Font("Segoe UI", 8.5F, FontStyle.Bold), .AutoSize = True, .Location = New Point(14, 14), .ForeColor = CLR_NAVY}
-        txtServerUrl = New TextBox With {.Location = New Point(130, 10), .Size = New Size(380, 26), .Font = New Font("Segoe UI", 9F), .PlaceholderText = "https://votre-domaine.com/licenses/api/admin.php"}
+        txtServerUrl = New TextBox With {.Location = New Point(130, 10), .Size = New Size(380, 26), .Font = New Font("Segoe UI", 9F), .AccessibleDescription = "https://votre-domaine.com/licenses/api/admin.php"}
 
         Dim lblTok = New Label With {.Text = "Token Admin :", .Font = New Font("Segoe UI", 8.5F, FontStyle.Bold), .AutoSize = True, .Location = New Point(524, 14), .ForeColor = CLR_NAVY}
         ' Masked by default. The "Voir" checkbox below toggles the masking.
-        txtAdminToken = New TextBox With {.Location = New Point(618, 10), .Size = New Size(220, 26), .Font = New Font("Courier New", 9F), .UseSystemPasswordChar = True, .PlaceholderText = "Votre token admin"}
+        txtAdminToken = New TextBox With {.Location = New Point(618, 10), .Size = New Size(220, 26), .Font = New Font("Courier New", 9F), .UseSystemPasswordChar = True, .AccessibleDescription = "Votre token admin"}
 
         picConnStatus = New PictureBox With {.Size = New Size(14, 14), .Location = New Point(852, 14), .BackColor = Color.LightGray, .BorderStyle = BorderStyle.None}
         ' The dot is painted from _isConnected rather than stored as an image. A state change only
@@ -144,7 +144,7 @@ Public Class FrmAdminLicense
         cboDuration.SelectedIndex = 3
 
         Dim lblNotes = New Label With {.Text = "Notes internes :", .AutoSize = True, .Location = New Point(16, 282), .ForeColor = Color.FromArgb(55, 65, 81), .Font = New Font("Segoe UI", 8.5F, FontStyle.Bold)}
-        txtNotes = New TextBox With {.Location = New Point(16, 302), .Size = New Size(390, 28), .PlaceholderText = "Optionnel — note interne…", .Font = New Font("Segoe UI", 9F)}
+        txtNotes = New TextBox With {.Location = New Point(16, 302), .Size = New Size(390, 28), .AccessibleDescription = "Optionnel — note interne…", .Font = New Font("Segoe UI", 9F)}
 
         btnGenerate = New Button With {.Text = "🔑  GÉNÉRER LA LICENCE", .Location = New Point(16, 340), .Size = New Size(390, 44), .Font = New Font("Segoe UI", 11F, FontStyle.Bold), .BackColor = CLR_NAVY, .ForeColor = CLR_WHITE, .FlatStyle = FlatStyle.Flat, .Cursor = Cursors.Hand}
         btnGenerate.FlatAppearance.BorderSize = 0
@@ -192,7 +192,7 @@ Public Class FrmAdminLicense
         Dim pnlTool = New Panel With {.Height = 52, .Dock = DockStyle.Top,
                                       .BackColor = CLR_BG, .Padding = New Padding(0)}
 
-        txtSearch = New TextBox With {.Location = New Point(16, 14), .Size = New Size(280, 28), .Font = New Font("Segoe UI", 10F), .PlaceholderText = "🔍  Rechercher clé, client, email…"}
+        txtSearch = New TextBox With {.Location = New Point(16, 14), .Size = New Size(280, 28), .Font = New Font("Segoe UI", 10F), .AccessibleDescription = "🔍  Rechercher clé, client, email…"}
         ' Enter runs the same path as the search button, which resets paging to page 1 before
         ' loading.
         AddHandler txtSearch.KeyDown, Sub(s, e)
@@ -401,7 +401,7 @@ Public Class FrmAdminLicense
                                   .Font = New Font("Segoe UI", 8.5F, FontStyle.Bold),
                                   .ForeColor = Color.FromArgb(55, 65, 81)}
         Dim txt = New TextBox With {.Location = New Point(loc.X, loc.Y + 20), .Size = New Size(w, 28),
-                                    .Font = New Font("Segoe UI", 10F), .PlaceholderText = placeholder}
+                                    .Font = New Font("Segoe UI", 10F), .AccessibleDescription = placeholder}
         parent.Controls.AddRange({lbl, txt})
         Return txt
     End Function

@@ -352,7 +352,7 @@ Partial Class FrmApprovisionnement
         Me.txtRechProd.Font = New System.Drawing.Font("Segoe UI", 9.5!)
         Me.txtRechProd.Location = New System.Drawing.Point(72, 7)
         Me.txtRechProd.Name = "txtRechProd"
-        Me.txtRechProd.PlaceholderText = "Code ou nom…"
+        Me.txtRechProd.AccessibleDescription = "Code ou nom…"
         Me.txtRechProd.Size = New System.Drawing.Size(185, 23)
         '
         'btnChercherProd

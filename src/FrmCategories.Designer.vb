@@ -209,7 +209,7 @@ Partial Class FrmCategories
         Me.txtRecherche.Font = New System.Drawing.Font("Segoe UI", 10.0!)
         Me.txtRecherche.Location = New System.Drawing.Point(8, 8)
         Me.txtRecherche.Name = "txtRecherche"
-        Me.txtRecherche.PlaceholderText = "Rechercher une catégorie..."
+        Me.txtRecherche.AccessibleDescription = "Rechercher une catégorie..."
         Me.txtRecherche.Size = New System.Drawing.Size(884, 25)
         Me.txtRecherche.TabIndex = 0
         '
@@ -257,7 +257,7 @@ Partial Class FrmCategories
         Me.txtNom.Location = New System.Drawing.Point(159, 15)
         Me.txtNom.MaxLength = 100
         Me.txtNom.Name = "txtNom"
-        Me.txtNom.PlaceholderText = "Ex : Boissons, Alimentaire, Cosmétiques..."
+        Me.txtNom.AccessibleDescription = "Ex : Boissons, Alimentaire, Cosmétiques..."
         Me.txtNom.Size = New System.Drawing.Size(722, 24)
         Me.txtNom.TabIndex = 1
         '

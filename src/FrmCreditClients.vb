@@ -71,7 +71,7 @@ Partial Public Class FrmCreditClients
 
         txtRecherche = New TextBox With {.Dock = DockStyle.Top, .Height = 30,
                                           .Font = New Font("Segoe UI", 10),
-                                          .PlaceholderText = "Rechercher un client (nom, téléphone)…"}
+                                          .AccessibleDescription = "Rechercher un client (nom, téléphone)…"}
 
         Dim pnlEspace As New Panel With {.Dock = DockStyle.Top, .Height = 8}
         dgvClients = New DataGridView With {

@@ -127,7 +127,7 @@ Partial Class FrmEtiquettes
         Me.txtRecherche.Location = New System.Drawing.Point(10, 32)
         Me.txtRecherche.Name = "txtRecherche"
         Me.txtRecherche.Size = New System.Drawing.Size(390, 26)
-        Me.txtRecherche.PlaceholderText = "Nom ou code produit…"
+        Me.txtRecherche.AccessibleDescription = "Nom ou code produit…"
         '
         'dgvProduits
         '

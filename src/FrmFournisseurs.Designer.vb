@@ -181,7 +181,7 @@ Partial Class FrmFournisseurs
         Me.txtRecherche.Font = New System.Drawing.Font("Segoe UI", 9.75!)
         Me.txtRecherche.Location = New System.Drawing.Point(100, 10)
         Me.txtRecherche.Name = "txtRecherche"
-        Me.txtRecherche.PlaceholderText = "Nom du fournisseur..."
+        Me.txtRecherche.AccessibleDescription = "Nom du fournisseur..."
         Me.txtRecherche.Size = New System.Drawing.Size(280, 25)
         Me.txtRecherche.TabIndex = 1
         '

@@ -92,7 +92,7 @@ Partial Public Class FrmRetours
         ' typing.
         txtRecherche = New TextBox With {
             .Dock = DockStyle.Fill, .Font = New Font("Segoe UI", 10),
-            .PlaceholderText = "N° de facture ou nom du client…"
+            .AccessibleDescription = "N° de facture ou nom du client…"
         }
         btnRechercher = New Button With {
             .Text = "🔍  Chercher", .Dock = DockStyle.Right, .Width = 130,

@@ -606,7 +606,7 @@ Public Class FrmTicket
         Dim texte As String = ObtenirTexteComplet()
         ' CRLF and CR are reduced to LF before splitting, so each element is exactly one printed
         ' line. A trailing line break produces a final empty line.
-        _lignesImpression = texte.Replace(vbCr, "").Split(vbLf, StringSplitOptions.None)
+        _lignesImpression = texte.Replace(vbCr, "").Split({vbLf}, StringSplitOptions.None)
         _ligneActuelle = 0
     End Sub
 

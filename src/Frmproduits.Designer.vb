@@ -246,7 +246,7 @@ Partial Class Frmproduits
         Me.txtRecherche.Font = New System.Drawing.Font("Segoe UI", 10.0!)
         Me.txtRecherche.Location = New System.Drawing.Point(8, 8)
         Me.txtRecherche.Name = "txtRecherche"
-        Me.txtRecherche.PlaceholderText = "Rechercher par code ou nom de produit..."
+        Me.txtRecherche.AccessibleDescription = "Rechercher par code ou nom de produit..."
         Me.txtRecherche.Size = New System.Drawing.Size(1184, 25)
         Me.txtRecherche.TabIndex = 0
         '
@@ -331,7 +331,7 @@ Partial Class Frmproduits
         Me.txtCode.Font = New System.Drawing.Font("Segoe UI", 9.5!)
         Me.txtCode.Location = New System.Drawing.Point(151, 15)
         Me.txtCode.Name = "txtCode"
-        Me.txtCode.PlaceholderText = "Ex : PROD-001"
+        Me.txtCode.AccessibleDescription = "Ex : PROD-001"
         Me.txtCode.Size = New System.Drawing.Size(446, 24)
         Me.txtCode.TabIndex = 1
         '
@@ -357,7 +357,7 @@ Partial Class Frmproduits
         Me.txtNom.Font = New System.Drawing.Font("Segoe UI", 9.5!)
         Me.txtNom.Location = New System.Drawing.Point(735, 15)
         Me.txtNom.Name = "txtNom"
-        Me.txtNom.PlaceholderText = "Nom complet du produit"
+        Me.txtNom.AccessibleDescription = "Nom complet du produit"
         Me.txtNom.Size = New System.Drawing.Size(446, 24)
         Me.txtNom.TabIndex = 3
         '

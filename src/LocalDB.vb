@@ -304,6 +304,18 @@ Public Module LocalDB
     ''' Returns the first column of the first row, Nothing when there are no rows, and DBNull when
     ''' that value is NULL.
     ''' </summary>
+    Public Function ExecDataTable(sql As String, ParamArray parameters As SqliteParameter()) As DataTable
+        Return ExecDataTable(sql, CType(parameters, IEnumerable(Of SqliteParameter)))
+    End Function
+
+    Public Function ExecNonQuery(sql As String, ParamArray parameters As SqliteParameter()) As Integer
+        Return ExecNonQuery(sql, CType(parameters, IEnumerable(Of SqliteParameter)))
+    End Function
+
+    Public Function ExecScalar(sql As String, ParamArray parameters As SqliteParameter()) As Object
+        Return ExecScalar(sql, CType(parameters, IEnumerable(Of SqliteParameter)))
+    End Function
+
     Public Function ExecScalar(sql As String, Optional parameters As IEnumerable(Of SqliteParameter) = Nothing) As Object
         Using conn = OpenConnection()
             Using cmd As New Microsoft.Data.Sqlite.SqliteCommand(sql, conn)

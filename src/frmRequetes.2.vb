@@ -109,13 +109,13 @@ Partial Public Class frmRequetes
         If avecRecherche Then
             If idx = 10 Then
                 gbRecherche.Text = " 🔎 Recherche de produit "
-                txtRecherche.PlaceholderText = " Code ou nom du produit..."
+                txtRecherche.AccessibleDescription = " Code ou nom du produit..."
             ElseIf idx = 17 Then
                 gbRecherche.Text = " 🔎 Recherche client "
-                txtRecherche.PlaceholderText = " Nom, prénom, société ou téléphone..."
+                txtRecherche.AccessibleDescription = " Nom, prénom, société ou téléphone..."
             Else
                 gbRecherche.Text = " 🔎 Recherche "
-                txtRecherche.PlaceholderText = " Mot-clé..."
+                txtRecherche.AccessibleDescription = " Mot-clé..."
             End If
         End If
         ' Le bouton imprimer n'est visible que pour les factures d'un client

@@ -287,7 +287,7 @@ Partial Public Class frmRequetes
         ' Each handler is a lambda that ignores sender and event args. The action it calls reads
         ' the selected row again itself rather than receiving it from the menu.
         mnuItemReimprimer = New ToolStripMenuItem("🖨  Réimprimer le document")
-        AddHandler mnuItemReimprimer.Click, Sub() ReimprimerDocument()
+        AddHandler mnuItemReimprimer.Click, Sub() ReimprimerVente(NumeroFactureSelectionne())
 
         mnuItemModifier = New ToolStripMenuItem("✏️  Modifier la vente")
         AddHandler mnuItemModifier.Click, Sub() ModifierVenteSelectionnee()

@@ -439,7 +439,7 @@ Partial Public Class frmRequetes
             .Visible = False
         }
         btnImprimerFactures.FlatAppearance.BorderSize = 0
-        AddHandler btnImprimerFactures.Click, AddressOf ImprimerMesFacturesClient
+        AddHandler btnImprimerFactures.Click, AddressOf ImprimerFacturesClient
         ' The button is added to the same action panel as the export button, which is why the two
         ' need separate positions.
         pnlActions.Controls.Add(btnImprimerFactures)

@@ -197,7 +197,7 @@ Partial Class frmRequetes
         txtRecherche.Font = New Font("Segoe UI", 11F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
         txtRecherche.Location = New Point(45, 48)
         txtRecherche.Name = "txtRecherche"
-        txtRecherche.PlaceholderText = " Code ou nom du produit..."
+        txtRecherche.AccessibleDescription = " Code ou nom du produit..."
         txtRecherche.Size = New Size(290, 27)
         txtRecherche.TabIndex = 0
         ' 
