@@ -37,10 +37,6 @@ Public Module DatabaseInitializer
         ' Cette étape se produit avant CreateSchema().
         FixOrphanedUtilisateursOldReferences()
 
-        ' Migration « mobile_money » pour les bases existantes (avant CreateSchema qui
-        ' utilise IF NOT EXISTS et ne met pas à jour les CHECK constraints in-line).
-        MigrateModePaiementMobileMoney()
-
         ' Migration « imprimeur » dans la contrainte CHECK role des bases existantes.
         MigrateRoleImprimeur()
 
@@ -49,6 +45,10 @@ Public Module DatabaseInitializer
 
         ' Créer les tables additionnelles (v1.1+) — idempotent
         EnsureAdditionalTables()
+
+        ' Migration « mobile_money » des CHECK constraints in-line, que CreateSchema (IF NOT
+        ' EXISTS) ne met pas à jour : après lui, pour couvrir aussi une base toute neuve.
+        MigrateModePaiementMobileMoney()
 
         ' Si SQLite vient d'être créée → importer depuis MySQL
         If sqliteJustCreated AndAlso doImportMySQL Then
@@ -172,9 +172,7 @@ Public Module DatabaseInitializer
                 ' Each tuple names one table, the exact CHECK text written in its stored CREATE
                 ' statement, and the text that replaces it. The replacement does not contain the
                 ' old text, since 'virement' is followed by ,'mobile_money' instead of )), so a
-                ' second run finds nothing to match. On a database created in this same call,
-                ' CreateSchema only creates factures and paiements afterwards, with the older
-                ' CHECK text, so their rewrite happens on the next call to Initialize.
+                ' second run finds nothing to match.
                 For Each pat In patterns
                     ' LIKE acts only as a filter. It ignores ASCII case and treats _ as a
                     ' wildcard, while REPLACE matches byte for byte, so a row that passes LIKE

@@ -713,9 +713,9 @@ Partial Public Class FrmCreditClients
                                             ' the invoice.
                                             If mn > solde Then lblErreur.Text = "Le montant ne peut pas dépasser le solde dû (" & solde.ToString("N0", culture) & " FCFA)." : Return
                                             ' The payment mode is stored in lower case ("Carte
-                                            ' bancaire" becomes "carte bancaire"), and the notes
+                                            ' bancaire" becomes "carte"), and the notes
                                             ' are trimmed.
-                                            resultat.Valide = True : resultat.Montant = mn : resultat.Mode = cmbMode.Text.ToLower() : resultat.Notes = txtNotes.Text.Trim()
+                                            resultat.Valide = True : resultat.Montant = mn : resultat.Mode = cmbMode.Text.ToLower().Replace("carte bancaire", "carte") : resultat.Notes = txtNotes.Text.Trim()
                                             dlg.DialogResult = DialogResult.OK : dlg.Close()
                                         End Sub
                 .CancelButton = btnAnnul

@@ -314,12 +314,12 @@ Partial Public Class FrmVente
     '====================================
 
     Private Function ModePaiementVersBD(libelle As String) As String
-        ' "Mobile Money" maps to mobile_money; any other label is just lowercased, so "Espèces" is
-        ' stored as "espèces".
+        ' "Mobile Money" maps to mobile_money and "Carte bancaire" to carte; any other label is
+        ' just lowercased, so "Espèces" is stored as "espèces".
         If libelle = "Mobile Money" Then
             Return "mobile_money"
         Else
-            Return libelle.ToLower()
+            Return libelle.ToLower().Replace("carte bancaire", "carte")
         End If
     End Function
 

@@ -22,6 +22,9 @@ Public Class Frmlogin
         AddHandler btnCancelProxy.Click, AddressOf btnCancelProxy_Click
         ' Handler clic exact (CheckedChanged ne se déclenche pas toujours avec des contrôles custom)
         AddHandler chkShow.Click, AddressOf chkShow_Click
+        ' Se souvenir de moi : identifiant mémorisé à la dernière connexion
+        txtUser.Text = My.Settings.LastUserName
+        chkRemember.Checked = txtUser.Text <> ""
         ' Masquer le lien d'inscription si présent
         Try
             Registerlinklabel.Visible = False
@@ -96,7 +99,7 @@ Public Class Frmlogin
 
         Try
             ' Authentifier l'utilisateur
-            Dim sqlAuth = "SELECT user_id, username, email, role, poste, password FROM utilisateurs WHERE username=@ue OR (email IS NOT NULL AND email=@ue) LIMIT 1;"
+            Dim sqlAuth = "SELECT user_id, username, email, role, poste, password FROM utilisateurs WHERE (username=@ue OR (email IS NOT NULL AND email=@ue)) AND is_deleted = 0 LIMIT 1;"
             Dim dt = DBConfig.ExecDataTable(sqlAuth, {DBConfig.P("@ue", userIdentifier)})
 
             ' Vérifier si l'utilisateur existe
@@ -134,7 +137,7 @@ Public Class Frmlogin
                     isValid = True
                     ' Migrer sur place vers bcrypt
                     Dim bcryptHash As String = BCrypt.Net.BCrypt.HashPassword(pwd, 12, False)
-                    DBConfig.ExecNonQueryWithRetry("UPDATE utilisateurs SET password=@h WHERE user_id=@id LIMIT 1;",
+                    DBConfig.ExecNonQueryWithRetry("UPDATE utilisateurs SET password=@h WHERE user_id=@id;",
                                                    {DBConfig.P("@h", bcryptHash), DBConfig.P("@id", userId)}, 3)
                 End If
             End If
