@@ -71,6 +71,7 @@ Partial Class Frmproduits
         Me.btnEnregistrer = New System.Windows.Forms.Button()
         Me.btnSupprimer = New System.Windows.Forms.Button()
         Me.btnFermer = New System.Windows.Forms.Button()
+        Me.btnEtiquettes = New System.Windows.Forms.Button()
         Me.lblStatus = New System.Windows.Forms.Label()
         Me.pnlFormHeader = New System.Windows.Forms.Panel()
         Me.lblIdVal = New System.Windows.Forms.Label()
@@ -755,6 +756,7 @@ Partial Class Frmproduits
         Me.pnlButtons.Controls.Add(Me.btnEnregistrer)
         Me.pnlButtons.Controls.Add(Me.btnSupprimer)
         Me.pnlButtons.Controls.Add(Me.btnFermer)
+        Me.pnlButtons.Controls.Add(Me.btnEtiquettes)
         Me.pnlButtons.Controls.Add(Me.lblStatus)
         Me.pnlButtons.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.pnlButtons.Location = New System.Drawing.Point(0, 323)
@@ -830,6 +832,22 @@ Partial Class Frmproduits
         Me.btnFermer.TabIndex = 3
         Me.btnFermer.Text = "✖  Fermer"
         Me.btnFermer.UseVisualStyleBackColor = False
+        '
+        'btnEtiquettes
+        '
+        Me.btnEtiquettes.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnEtiquettes.BackColor = System.Drawing.Color.FromArgb(67, 97, 238)
+        Me.btnEtiquettes.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btnEtiquettes.FlatAppearance.BorderSize = 0
+        Me.btnEtiquettes.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnEtiquettes.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Bold)
+        Me.btnEtiquettes.ForeColor = System.Drawing.Color.White
+        Me.btnEtiquettes.Location = New System.Drawing.Point(1060, 11)
+        Me.btnEtiquettes.Name = "btnEtiquettes"
+        Me.btnEtiquettes.Size = New System.Drawing.Size(130, 30)
+        Me.btnEtiquettes.TabIndex = 4
+        Me.btnEtiquettes.Text = "🏷  Étiquettes…"
+        Me.btnEtiquettes.UseVisualStyleBackColor = False
         '
         'lblStatus
         '
@@ -947,6 +965,7 @@ Partial Class Frmproduits
     Friend WithEvents lblConsommable As System.Windows.Forms.Label
     Friend WithEvents cmbConsommable As System.Windows.Forms.ComboBox
     Friend WithEvents btnGererConsommables As System.Windows.Forms.Button
+    Friend WithEvents btnEtiquettes As System.Windows.Forms.Button
     Friend WithEvents lblPrixAchat As System.Windows.Forms.Label
     Friend WithEvents nudPrixAchat As System.Windows.Forms.NumericUpDown
     Friend WithEvents lblPrixVente As System.Windows.Forms.Label

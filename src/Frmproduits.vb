@@ -226,6 +226,13 @@ Public Class Frmproduits
         ChargerConsommables()
     End Sub
 
+    ' Ouvre l'écran des étiquettes produits (QR code ou code-barres Code 128).
+    Private Sub btnEtiquettes_Click(sender As Object, e As EventArgs) Handles btnEtiquettes.Click
+        Using frm As New FrmEtiquettes()
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
     Private Sub ChargerProduits(Optional filtre As String = "")
         Try
             ' COALESCE gives every display column a value: empty text, 0, or "—" for a product

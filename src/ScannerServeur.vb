@@ -249,7 +249,7 @@ Public Class ScannerServeur
     Private Function ObtenirIPLocale() As String
         Try
             Using sock As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.IP)
-                sock.Connect("8.8.8.8", 65530)
+                sock.Connect(My.Settings.LocalIpProbeHost, 65530)
                 Return DirectCast(sock.LocalEndPoint, IPEndPoint).Address.ToString()
             End Using
         Catch

@@ -76,6 +76,15 @@ Namespace My
             End Get
         End Property
         
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("127.0.0.1")>  _
+        Public ReadOnly Property LocalIpProbeHost() As String
+            Get
+                Return CType(Me("LocalIpProbeHost"),String)
+            End Get
+        End Property
+        
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("")>  _
@@ -94,6 +103,15 @@ Namespace My
         Public ReadOnly Property DatabasePort() As String
             Get
                 Return CType(Me("DatabasePort"),String)
+            End Get
+        End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:18470/licenses/api/")>  _
+        Public ReadOnly Property LicenseServerUrl() As String
+            Get
+                Return CType(Me("LicenseServerUrl"),String)
             End Get
         End Property
     End Class
