@@ -40,6 +40,16 @@ Namespace ReaLTaiizor.Controls
     Public Class ForeverTextBox
         Inherits TextBox
 
+        ''' <summary>The box paints its BaseColor; a transparent BackColor leaves it as it is.</summary>
+        Public Overrides Property BackColor As Color
+            Get
+                Return MyBase.BackColor
+            End Get
+            Set(value As Color)
+                If value.A = 255 Then MyBase.BackColor = value
+            End Set
+        End Property
+
         Public Property BaseColor As Color
             Get
                 Return BackColor
