@@ -1,10 +1,12 @@
 ''' <summary>Vendre → FrmVente, comme la caissière : code produit, Ajouter, mode de paiement, Enregistrer.</summary>
 Public Class VenteTests
 
-    ''' <summary>Sells one unit of the product through the sale screen; returns the messages shown.</summary>
-    Friend Shared Function Vendre(code As String, mode As String, Optional remplir As Action(Of FrmVente) = Nothing) As List(Of String)
+    ''' <summary>Sells one unit of the product through the sale screen (fenetre drives its other dialogs); returns the messages shown.</summary>
+    Friend Shared Function Vendre(code As String, mode As String, Optional remplir As Action(Of FrmVente) = Nothing,
+                                  Optional fenetre As Action(Of Form) = Nothing) As List(Of String)
         Using dlg As New DialoguesAuto With {.Reponse = Function(t) If(t.Contains("imprimer"), DialogResult.No, DialogResult.Yes)},
               frm As New FrmVente()
+            If fenetre IsNot Nothing Then dlg.Fenetre = fenetre
             frm.Show()
             frm.txtCodeProduit.Text = code
             Appeler(frm, "RechercherProduit")
