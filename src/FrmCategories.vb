@@ -237,7 +237,11 @@ Partial Public Class FrmCategories
             End If
 
             ' Reloads with the current search text so the saved row appears under the same filter.
+            Dim idEnregistre = _categorieId, statut = lblStatus.Text
             ChargerCategories(txtRecherche.Text)
+            ' Rebinding the grid selects its first row and loads that category; the saved one is
+            ' loaded back so that the next save applies to it.
+            ChargerCategorie(idEnregistre) : lblStatus.Text = statut
 
         Catch ex As Exception
             ' A duplicate name is detected by finding "UNIQUE" in the exception message, so the

@@ -692,7 +692,11 @@ Public Class FrmConsommables
             lblStatus.ForeColor = Color.FromArgb(40, 130, 76)
             ' Reloads the grid so the new values, the conversion and the alert highlight show at
             ' once.
+            Dim idEnregistre = _idConsommable, statut = lblStatus.Text
             ChargerListe()
+            ' Rebinding the grid selects its first row and loads that consumable; the saved one is
+            ' loaded back so that the next save or restock applies to it.
+            ChargerConsommable(idEnregistre) : lblStatus.Text = statut
         Catch ex As Exception
             MessageBox.Show("Erreur enregistrement : " & ex.Message, "Erreur",
                             MessageBoxButtons.OK, MessageBoxIcon.Error)

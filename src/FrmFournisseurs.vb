@@ -256,7 +256,11 @@ Public Class FrmFournisseurs
 
             ' Reloads with the current search text, so the saved row shows only if it matches that
             ' filter.
+            Dim idEnregistre = _fournisseurId, statut = lblStatus.Text
             ChargerFournisseurs(txtRecherche.Text)
+            ' Rebinding the grid selects its first row and loads that supplier; the saved one is
+            ' loaded back so that the next save applies to it.
+            ChargerFournisseur(idEnregistre) : lblStatus.Text = statut
         Catch ex As Exception
             ' Any error whose message contains "UNIQUE" is reported as a duplicate name and the
             ' name is selected for correction. Every other error gets a generic dialog.

@@ -627,8 +627,9 @@ Public Class Frmproduits
 
                 ' ── Recharger la liste, puis proposer d'ajouter un autre produit ─
                 Dim nomAjoute = txtNom.Text
-                ' The name was captured before this reload because rebinding the grid can raise
-                ' SelectionChanged and load another product into txtNom.
+                Dim idAjoute = _produitId
+                ' The name and id were captured before this reload because rebinding the grid can
+                ' raise SelectionChanged and load another product into the form.
                 ChargerProduits(txtRecherche.Text)
 
                 Dim rep2 = MessageBox.Show(
@@ -644,8 +645,7 @@ Public Class Frmproduits
                     btnNouveau_Click(Nothing, EventArgs.Empty)
                 Else
                     ' Rester sur le formulaire en mode édition du produit fraîchement créé
-                    _modeEdition = True
-                    lblIdVal.Text = "ID: " & _produitId.ToString()
+                    ChargerProduit(idAjoute)
                     lblStatus.Text = "✔  Produit ajouté : " & nomAjoute
                     btnSupprimer.Enabled = True
                 End If

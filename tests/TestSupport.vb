@@ -64,7 +64,8 @@ End Module
 ''' <summary>
 ''' Answers, while a test runs, the message boxes and modal windows that the program's code opens,
 ''' as a user would: each message box is recorded and answered by Reponse (Yes by default), each
-''' other new modal window is handed to Fenetre (closed by default).
+''' other new modal window is handed to Fenetre (closed by default). Mono's timer does not tick
+''' again while Fenetre runs: a dialog that Fenetre itself opens needs a DialoguesAuto of its own.
 ''' </summary>
 Public Class DialoguesAuto
     Implements IDisposable
