@@ -375,6 +375,8 @@ Public Class FrmAdminLicense
             End Using
         Catch
         End Try
+        ' Sans URL enregistrée, on part de l'adresse du serveur de licence (My.Settings).
+        If txtServerUrl.Text = "" Then txtServerUrl.Text = My.Settings.LicenseServerUrl & "admin.php"
     End Sub
 
     ' ================================================================
