@@ -239,7 +239,11 @@ Public Class FrmFactureA4
             lblStatus.Text = "Aperçu avant impression…"
             ' Modal call, so the status line changes to "closed" only after the preview window is
             ' dismissed.
+            ' Sous Mono, l'aperçu laisse son contrôleur sur le document : sans cette remise en place,
+            ' l'impression suivante n'atteindrait jamais l'imprimante.
+            Dim controleur = pdFacture.PrintController
             pv.ShowDialog()
+            pdFacture.PrintController = controleur
             lblStatus.Text = "Aperçu fermé"
         Catch ex As Exception
             ' Any exception thrown while rendering, for example from a null shop name, is reported
@@ -350,6 +354,7 @@ Public Class FrmFactureA4
     ' DESSIN DE LA FACTURE
     ' ============================================================
     Private Sub pdFacture_PrintPage(sender As Object, e As PrintPageEventArgs) Handles pdFacture.PrintPage
+        ImpressionHelper.AjusterEchelleImpression(sender, e)
         ' The delivery-note layout is drawn entirely by DessinerBordereau. Everything below this
         ' point is the invoice/quote layout.
         If _modeBordereau Then
@@ -452,8 +457,8 @@ Public Class FrmFactureA4
         g.FillRectangle(bgHdl, colDroiteX, y, colDroiteW, infoH)
         g.DrawRectangle(bleuPen, colDroiteX, y, colDroiteW, infoH)
         Dim yInfo = y + 3
-        Dim fmtInfoLabel = New StringFormat() With {.Alignment = StringAlignment.Near, .LineAlignment = StringAlignment.Center}
-        Dim fmtInfoValeur = New StringFormat() With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
+        Dim fmtInfoLabel = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = StringAlignment.Near, .LineAlignment = StringAlignment.Center}
+        Dim fmtInfoValeur = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
         For Each il In infoLignes
             ' Label and value share one rectangle, one aligned near and the other far. The label
             ' therefore sits at the left edge and the value at the right on the same line.
@@ -522,7 +527,7 @@ Public Class FrmFactureA4
             ' inset by 4 units on each side (width − 8).
             Dim aln = If(i = 0, StringAlignment.Near, StringAlignment.Far)
             Dim r = New RectangleF(xC(i) + 4, y, cW(i) - 8, hE2)
-            Dim fmt = New StringFormat() With {.Alignment = aln, .LineAlignment = StringAlignment.Center}
+            Dim fmt = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = aln, .LineAlignment = StringAlignment.Center}
             g.DrawString(entetes(i), fHeader, blanBrush, r, fmt)
         Next
         y += hE2
@@ -560,7 +565,7 @@ Public Class FrmFactureA4
             For i = 0 To 5
                 Dim aln = If(i = 0, StringAlignment.Near, StringAlignment.Far)
                 Dim r = New RectangleF(xC(i) + 4, y, cW(i) - 8, hLigne)
-                Dim fmt = New StringFormat() With {.Alignment = aln, .LineAlignment = StringAlignment.Center}
+                Dim fmt = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = aln, .LineAlignment = StringAlignment.Center}
                 ' The TTC column is drawn in the bold header font and blue so it stands out from
                 ' the other amounts.
                 Dim fnt = If(i = 5, fHeader, fNorm)
@@ -628,8 +633,8 @@ Public Class FrmFactureA4
             End If
             Dim rLbl = New RectangleF(cTotX, y, cTotW * 0.55F, hL)
             Dim rVal = New RectangleF(cTotX + cTotW * 0.55F, y, cTotW * 0.45F, hL)
-            Dim fmtVal = New StringFormat() With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
-            Dim fmtLbl = New StringFormat() With {.LineAlignment = StringAlignment.Center}
+            Dim fmtVal = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
+            Dim fmtLbl = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .LineAlignment = StringAlignment.Center}
             g.DrawString(lt.Item1, fLbl, brLbl, rLbl, fmtLbl)
             g.DrawString(lt.Item2, fVal, brVal, rVal, fmtVal)
             y += hL + If(estHl, 6, 2)
@@ -984,8 +989,8 @@ Public Class FrmFactureA4
         g.FillRectangle(bgHdl, colDroiteX, y, colDroiteW, infoH)
         g.DrawRectangle(bleuPen, colDroiteX, y, colDroiteW, infoH)
         Dim yInfo = y + 3
-        Dim fmtInfoLabel = New StringFormat() With {.Alignment = StringAlignment.Near, .LineAlignment = StringAlignment.Center}
-        Dim fmtInfoValeur = New StringFormat() With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
+        Dim fmtInfoLabel = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = StringAlignment.Near, .LineAlignment = StringAlignment.Center}
+        Dim fmtInfoValeur = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
         For Each il In infoLignes
             Dim rLbl = New RectangleF(colDroiteX + 4, yInfo, colDroiteW - 8, ligneH)
             Dim rVal = New RectangleF(colDroiteX + 4, yInfo, colDroiteW - 8, ligneH)
@@ -1043,7 +1048,7 @@ Public Class FrmFactureA4
             ' left-aligned.
             Dim aln = If(i = 2, StringAlignment.Far, StringAlignment.Near)
             Dim r = New RectangleF(xC(i) + 4, y, cW(i) - 8, hE2)
-            Dim fmt = New StringFormat() With {.Alignment = aln, .LineAlignment = StringAlignment.Center}
+            Dim fmt = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = aln, .LineAlignment = StringAlignment.Center}
             g.DrawString(entetes(i), fHeader, blanBrush, r, fmt)
         Next
         y += hE2
@@ -1065,7 +1070,7 @@ Public Class FrmFactureA4
             For i = 0 To 2
                 Dim aln = If(i = 2, StringAlignment.Far, StringAlignment.Near)
                 Dim r = New RectangleF(xC(i) + 4, y, cW(i) - 8, hLigne)
-                Dim fmt = New StringFormat() With {.Alignment = aln, .LineAlignment = StringAlignment.Center}
+                Dim fmt = New StringFormat() With {.FormatFlags = ImpressionHelper.SansRognage, .Alignment = aln, .LineAlignment = StringAlignment.Center}
                 g.DrawString(vals(i), fNorm, noirBrush, r, fmt)
             Next
             y += hLigne

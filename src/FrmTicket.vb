@@ -231,7 +231,11 @@ Public Class FrmTicket
             ' ShowDialog blocks until the preview closes. The preview renders through the same
             ' PrintDocument1 and PrintPage handler, and BeginPrint resets the line index, so a
             ' later real print starts again at the first line.
+            ' Sous Mono, l'aperçu laisse son contrôleur sur le document : sans cette remise en place,
+            ' l'impression suivante n'atteindrait jamais l'imprimante.
+            Dim controleur = PrintDocument1.PrintController
             PrintPreviewDialog1.ShowDialog()
+            PrintDocument1.PrintController = controleur
             lblStatus.Text = "Aperçu fermé"
 
         Catch ex As Exception
@@ -633,6 +637,7 @@ Public Class FrmTicket
         ' Called once per page. It draws lines from _ligneActuelle until the next one would not
         ' fit, then says whether another page follows. Coordinates are in hundredths of an inch.
         Dim g As Graphics = e.Graphics
+        ImpressionHelper.AjusterEchelleImpression(sender, e)
 
         ' Zone imprimable
         ' Thermique : on utilise la pleine largeur physique du papier

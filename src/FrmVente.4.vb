@@ -398,9 +398,10 @@ Partial Public Class FrmVente
         End If
     End Sub
 
-    Private Sub FrmVente_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        ' Stops the scanner when the screen closes. Any exception is ignored, including one raised
-        ' when _scanner was never created, so closing the form cannot fail here.
+    Private Sub FrmVente_FormClosed(sender As Object, e As EventArgs) Handles Me.FormClosed, Me.Disposed
+        ' Stops the scanner when the screen closes, or is disposed by Form1 without closing. Any
+        ' exception is ignored, including one raised when _scanner was never created, so closing
+        ' the form cannot fail here.
         Try : _scanner.Arrêter() : Catch : End Try
     End Sub
 

@@ -164,6 +164,29 @@ Public Module ImpressionHelper
         Return sb.ToString()
     End Function
 
+    Public ReadOnly SousMonoLinux As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Environment.OSVersion.Platform = PlatformID.Unix
+
+    ''' <summary>
+    ''' Sous Mono (Linux), libgdiplus place le texte d'une impression réelle à un point (1/72 po) par unité
+    ''' au lieu de 1/100 po, alors que les traits suivent l'unité Display : le texte sortirait agrandi de
+    ''' 100/72 et rogné à droite. En unité Point, texte et traits comptent un point par unité, et l'échelle
+    ''' 0,72 ramène l'unité au 1/100 po attendu. À appeler en tête de chaque PrintPage ; l'aperçu est déjà juste.
+    ''' </summary>
+    Public Sub AjusterEchelleImpression(sender As Object, e As Printing.PrintPageEventArgs)
+        Dim doc = TryCast(sender, Printing.PrintDocument)
+        If SousMonoLinux AndAlso doc IsNot Nothing AndAlso Not doc.PrintController.IsPreview Then
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            e.Graphics.ScaleTransform(0.72F, 0.72F)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sous Mono (Linux), un texte placé dans un rectangle n'arrive pas sur la page imprimée (libgdiplus
+    ''' le rogne contre les bornes vides du Graphics d'impression) : les StringFormat d'impression prennent
+    ''' ces drapeaux (NoClip là, aucun ailleurs).
+    ''' </summary>
+    Public ReadOnly SansRognage As StringFormatFlags = If(SousMonoLinux, StringFormatFlags.NoClip, Nothing)
+
     ''' <summary>Affiche le ticket dans une fenêtre dédiée.</summary>
     Public Sub AfficherTicket(texteTicket As String, numeroFacture As String)
         ' ShowDialog blocks until the window closes, then Using disposes the form.

@@ -742,6 +742,13 @@ Public Class frmAccueil
                     ' DrawToBitmap renders the form's controls at its current size, so a maximised
                     ' window gives a screen-sized image.
                     Me.DrawToBitmap(bmp, New Rectangle(0, 0, Me.Width, Me.Height))
+                    ' Sous Mono, DrawToBitmap ne dessine que le contrôle lui-même : les enfants sont
+                    ' ajoutés un à un.
+                    If ImpressionHelper.SousMonoLinux Then
+                        Using g = Graphics.FromImage(bmp)
+                            DessinerEnfants(Me, g)
+                        End Using
+                    End If
                     bmp.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Png)
                     MessageBox.Show("Dashboard exporté avec succès!", "Succès", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
@@ -750,6 +757,23 @@ Public Class frmAccueil
             ' Dialog, drawing and save errors all end up here and are shown to the user.
             MessageBox.Show("Erreur lors de l'export : " & ex.Message, "Erreur", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws each visible child of parent, from the back to the front, at its place on g (parent's
+    ''' surface); each child is drawn with its own children on an image of its size, so that nothing
+    ''' spills out of it.
+    ''' </summary>
+    Private Sub DessinerEnfants(parent As Control, g As Graphics)
+        For i = parent.Controls.Count - 1 To 0 Step -1
+            Dim c = parent.Controls(i)
+            If Not c.Visible OrElse c.Width <= 0 OrElse c.Height <= 0 Then Continue For
+            Using img As New Bitmap(c.Width, c.Height), gi = Graphics.FromImage(img)
+                c.DrawToBitmap(img, New Rectangle(Point.Empty, c.Size))
+                DessinerEnfants(c, gi)
+                g.DrawImage(img, c.Left, c.Top)
+            End Using
+        Next
     End Sub
 
     ''' <summary>
