@@ -71,7 +71,8 @@ Public Class FrmSync
     ''' Without these removals the service would keep references to the closed form and go on
     ''' calling its handlers.
     ''' </summary>
-    Private Sub FrmSync_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub FrmSync_FormClosed(sender As Object, e As EventArgs) Handles MyBase.FormClosed, MyBase.Disposed
+        ' Form1 remplace l'écran par Dispose, sans Close : Disposed désabonne aussi dans ce cas.
         RemoveHandler SyncService.SyncStarted, AddressOf OnSyncStarted
         RemoveHandler SyncService.SyncCompleted, AddressOf OnSyncCompleted
         RemoveHandler SyncService.SyncFailed, AddressOf OnSyncFailed

@@ -25,7 +25,7 @@ Public Module PosteSeed
     ''' These strings are matched against the name column of sqlite_sequence. A table left out of
     ''' this list keeps counting from its own current sequence on every station.
     ''' </summary>
-    Private ReadOnly TABLES_A_DECALER() As String = {
+    Friend ReadOnly TABLES_A_DECALER() As String = {
         "boutique_info", "categories", "fournisseurs", "utilisateurs",
         "clients", "produits", "factures", "lignes_facture",
         "paiements", "mouvements_stock", "historique_prix",
