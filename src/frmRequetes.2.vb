@@ -303,7 +303,7 @@ Partial Public Class frmRequetes
     End Function
 
     ''' <summary>Point d'entree unique des requetes du module (applique le filtre caisse).</summary>
-    Private Function ExecRapport(sql As String, Optional parametres As IEnumerable(Of Microsoft.Data.Sqlite.SqliteParameter) = Nothing) As DataTable
+    Private Function ExecRapport(sql As String, ParamArray parametres As Microsoft.Data.Sqlite.SqliteParameter()) As DataTable
         ' Parameters pass through untouched; the register condition is added as SQL text, not as a
         ' parameter, before the query runs.
         Return DBConfig.ExecDataTable(AppliquerFiltreCaisse(sql), parametres)

@@ -142,8 +142,16 @@ Partial Public Class frmRequetes
                                        End Sub
             ' ImprimerPage is called once per page for as long as it sets HasMorePages to True.
             AddHandler doc.PrintPage, AddressOf ImprimerPage
+            ' Sous Mono, l'aperçu laisse son contrôleur sur le document et son bouton Imprimer ne
+            ' fait rien : le contrôleur est remis après chaque rendu et ce bouton imprime ici.
+            Dim controleur = doc.PrintController
+            AddHandler doc.EndPrint, Sub(s, ev) doc.PrintController = controleur
 
             Using preview As New PrintPreviewDialog()
+                If ImpressionHelper.SousMonoLinux Then
+                    AddHandler preview.Controls.OfType(Of ToolBar)().First().ButtonClick,
+                        Sub(s, ev) If 0.Equals(ev.Button.Tag) Then doc.Print()
+                End If
                 preview.Document = doc
                 preview.WindowState = FormWindowState.Maximized
                 preview.Text = "Aperçu avant impression — BrasavanPrint"
@@ -162,6 +170,7 @@ Partial Public Class frmRequetes
     ''' </summary>
     Private Sub ImprimerPage(sender As Object, e As PrintPageEventArgs)
         Dim gfx As Graphics = e.Graphics
+        ImpressionHelper.AjusterEchelleImpression(sender, e)
         Dim margins As RectangleF = e.MarginBounds
         Dim xBase As Single = margins.Left
         Dim yPos As Single = margins.Top
@@ -178,7 +187,7 @@ Partial Public Class frmRequetes
               fPied As New Font("Segoe UI", 7, FontStyle.Italic),
               bHeader As New SolidBrush(Color.FromArgb(26, 115, 232)),
               bAlt As New SolidBrush(Color.FromArgb(240, 245, 255)),
-              stringF As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter}
+              stringF As New StringFormat With {.FormatFlags = ImpressionHelper.SansRognage, .Trimming = StringTrimming.EllipsisCharacter}
 
             ' ── En-tête page 1 ───────────────────────────────────────────────
             If _printPageNum = 1 Then

@@ -95,6 +95,7 @@ Public Class LicenceTests
         Dim serveur = ServeurLicence.Demarrer(port)
         Try
             PointerServeur(port)
+            Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
             Using frm As New FrmAdminLicense()
                 frm.Show()
                 Dim statut = Tous(frm).OfType(Of StatusStrip)().First().Items.OfType(Of ToolStripStatusLabel)().First()
