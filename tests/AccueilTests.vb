@@ -33,7 +33,7 @@ Public Class AccueilTests
 
             ' Carte de licence (aucune licence ici) : son bouton ouvre l'activation.
             Dim licence = acc.TableLayoutPanel3.Controls.Cast(Of Control)().Single(Function(c) "LicencePanel".Equals(c.Tag))
-            Assert.Equal("LICENCE BrasavanPrint  NON ACTIVEE", ImpressionTests.Tous(licence).OfType(Of Label)().First().Text)
+            Assert.Equal("LICENCE BrasavanPrint  NON ACTIVEE", Tous(licence).OfType(Of Label)().First().Text)
             Dim ouvertes As New List(Of String)
             ImpressionTests.Piloter(dlg, Sub(w)
                                              ouvertes.Add(w.GetType().Name)

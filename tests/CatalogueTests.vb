@@ -18,11 +18,6 @@ Friend Module MenuPrincipal
         Next
     End Sub
 
-    ''' <summary>A private field of a screen built in code (its controls have no Name).</summary>
-    Friend Function Champ(Of T)(cible As Object, nom As String) As T
-        Return DirectCast(cible.GetType().GetField(nom, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(cible), T)
-    End Function
-
     Friend Function Unique(prefixe As String) As String
         Return prefixe & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpper()
     End Function

@@ -79,15 +79,15 @@ Public Class CreditTests
 
         Using dlg As New DialoguesAuto, main As New Form1()
             Dim frm = DevisTests.Ecran(Of FrmCreditClients)(main, main.btnMenuCredits)
-            DevisTests.Champ(Of TextBox)(frm, "txtRecherche").Text = c.Nom
+            Champ(Of TextBox)(frm, "txtRecherche").Text = c.Nom
             Dim fin = Now.AddSeconds(1)
             Do While Now < fin
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
-            Dim carte = Function(nom As String) Espaces(DevisTests.Champ(Of Label)(frm, nom).Text)
+            Dim carte = Function(nom As String) Espaces(Champ(Of Label)(frm, nom).Text)
             Assert.Equal({"3 000 F", "10 000 F", "7 000 F"}, {carte("lblInfoEncoursVal"), carte("lblInfoPlafondVal"), carte("lblInfoDispoVal")})
-            Assert.Equal(idFacture, CInt(DevisTests.Champ(Of DataGridView)(frm, "dgvFactures").SelectedRows(0).Cells("IdFacture").Value))
+            Assert.Equal(idFacture, CInt(Champ(Of DataGridView)(frm, "dgvFactures").SelectedRows(0).Cells("IdFacture").Value))
 
             Dim erreur = ""
             Dim verser = Sub(montants As String())
@@ -98,19 +98,19 @@ Public Class CreditTests
                                                                     Next
                                                                     erreur = DevisTests.Trouver(Of Label)(f, "Le montant")?.Text
                                                                 End Sub)
-                             DevisTests.Champ(Of Button)(frm, "btnVersement").PerformClick()
+                             Champ(Of Button)(frm, "btnVersement").PerformClick()
                          End Sub
             verser({"5000", "1000"})
             Assert.Equal("Le montant ne peut pas dépasser le solde dû (3 000 FCFA).", Espaces(erreur))
             Assert.Equal(2000D, CDec(Scalar("SELECT solde_du FROM factures WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
-            Assert.Equal(1, DevisTests.Champ(Of DataGridView)(frm, "dgvVersements").Rows.Count)
+            Assert.Equal(1, Champ(Of DataGridView)(frm, "dgvVersements").Rows.Count)
 
             verser({"2000"})
             Dim r = LocalDB.ExecDataTable("SELECT solde_du, statut, (SELECT SUM(montant) FROM versements_credit WHERE id_facture = @id) AS verse FROM factures WHERE id_facture = @id",
                                           LocalDB.P("@id", idFacture)).Rows(0)
             Assert.Equal({0D, 3000D}, {CDec(r("solde_du")), CDec(r("verse"))})
             Assert.Equal("payée", r("statut"))
-            Assert.Equal(0, DevisTests.Champ(Of DataGridView)(frm, "dgvClients").Rows.Count)
+            Assert.Equal(0, Champ(Of DataGridView)(frm, "dgvClients").Rows.Count)
         End Using
     End Sub
 

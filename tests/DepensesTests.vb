@@ -4,9 +4,9 @@ Public Class DepensesTests
     Private Shared ReadOnly Jour As New Date(2021, 3, 15)
 
     Private Shared Sub Periode(frm As FrmDepenses, d As Date)
-        DevisTests.Champ(Of DateTimePicker)(frm, "dtDebut").Value = d
-        DevisTests.Champ(Of DateTimePicker)(frm, "dtFin").Value = d
-        DevisTests.Champ(Of Button)(frm, "btnFiltrer").PerformClick()
+        Champ(Of DateTimePicker)(frm, "dtDebut").Value = d
+        Champ(Of DateTimePicker)(frm, "dtFin").Value = d
+        Champ(Of Button)(frm, "btnFiltrer").PerformClick()
     End Sub
 
     ' « Autre » exige de préciser la nature, qui devient la catégorie ; la dépense compte dans le
@@ -28,17 +28,17 @@ Public Class DepensesTests
                                                    DevisTests.Trouver(Of Button)(f, "Enregistrer").PerformClick()
                                                End Sub)
             Dim frm = DevisTests.Ecran(Of FrmDepenses)(main, main.btnMenuDepenses)
-            DevisTests.Champ(Of Button)(frm, "btnNouvelle").PerformClick()
+            Champ(Of Button)(frm, "btnNouvelle").PerformClick()
             Assert.Equal("Veuillez préciser la nature de la dépense.", erreur)
 
             Periode(frm, Jour)
-            Dim dgv = DevisTests.Champ(Of DataGridView)(frm, "dgvDepenses")
+            Dim dgv = Champ(Of DataGridView)(frm, "dgvDepenses")
             Assert.Equal(1, dgv.Rows.Count)
             Assert.Equal(nature, dgv.Rows(0).Cells("Catégorie").Value)
-            Assert.Equal("12 500 FCFA", CreditTests.Espaces(DevisTests.Champ(Of Label)(frm, "lblTotalVal").Text))
+            Assert.Equal("12 500 FCFA", CreditTests.Espaces(Champ(Of Label)(frm, "lblTotalVal").Text))
 
             DevisTests.Selectionner(dgv, "Catégorie", nature)
-            DevisTests.Champ(Of Button)(frm, "btnSupprimer").PerformClick()
+            Champ(Of Button)(frm, "btnSupprimer").PerformClick()
             Assert.Equal(0, dgv.Rows.Count)
             Assert.Equal(1L, CLng(Scalar("SELECT is_deleted FROM depenses WHERE categorie = @c", LocalDB.P("@c", nature))))
         End Using
@@ -54,8 +54,8 @@ Public Class DepensesTests
         Using main As New Form1()
             Dim frm = DevisTests.Ecran(Of FrmDepenses)(main, main.btnMenuDepenses)
             Periode(frm, Jour.AddDays(1))
-            DevisTests.Selectionner(DevisTests.Champ(Of DataGridView)(frm, "dgvDepenses"), "Catégorie", categorie)
-            Assert.False(DevisTests.Champ(Of Button)(frm, "btnSupprimer").Enabled)
+            DevisTests.Selectionner(Champ(Of DataGridView)(frm, "dgvDepenses"), "Catégorie", categorie)
+            Assert.False(Champ(Of Button)(frm, "btnSupprimer").Enabled)
         End Using
     End Sub
 

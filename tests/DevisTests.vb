@@ -11,11 +11,6 @@ Public Class DevisTests
         Return DirectCast(main.PnlContent.Tag, T)
     End Function
 
-    ''' <summary>A control the screen builds in code and keeps in a private field.</summary>
-    Friend Shared Function Champ(Of T)(cible As Object, nom As String) As T
-        Return DirectCast(cible.GetType().GetField(nom, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(cible), T)
-    End Function
-
     ''' <summary>The first control of that type whose text starts so, at any depth (dialogs built in code name none).</summary>
     Friend Shared Function Trouver(Of T As Control)(parent As Control, Optional debut As String = "") As T
         For Each c As Control In parent.Controls

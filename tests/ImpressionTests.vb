@@ -10,18 +10,8 @@ Public Class ImpressionTests
 
 #Region "Aides (aussi pour AccueilTests et UtilisateursTests)"
 
-    ''' <summary>A control and all the controls inside it.</summary>
-    Friend Shared Function Tous(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Tous(x)))
-    End Function
-
     Friend Shared Function Bouton(c As Control, texte As String) As Button
         Return Tous(c).OfType(Of Button)().First(Function(b) b.Text = texte)
-    End Function
-
-    ''' <summary>A private field of a form built in code (its controls have no Name).</summary>
-    Friend Shared Function Champ(Of T)(cible As Object, nom As String) As T
-        Return DirectCast(cible.GetType().GetField(nom, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(cible), T)
     End Function
 
     ''' <summary>The screen Form1 hosts after a menu click.</summary>

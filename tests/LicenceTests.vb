@@ -37,10 +37,6 @@ Public Class LicenceTests
         Return port
     End Function
 
-    Private Shared Function Tous(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Tous(x)))
-    End Function
-
     <Fact>
     Public Sub SansFichier_NonActivee_EtLActivationSOuvre()
         Assert.False(File.Exists(LicenseManager.LicenseFilePath))
@@ -95,9 +91,11 @@ Public Class LicenceTests
         Dim serveur = ServeurLicence.Demarrer(port)
         Try
             PointerServeur(port)
-            Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
             Using frm As New FrmAdminLicense()
                 frm.Show()
+                ' Mono's WindowsFormsSynchronizationContext posts to the thread of the run's first
+                ' control, which need not be this test's: Tester's await comes back on the pool.
+                Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
                 Dim statut = Tous(frm).OfType(Of StatusStrip)().First().Items.OfType(Of ToolStripStatusLabel)().First()
                 Tous(frm).OfType(Of Button)().First(Function(b) b.Text.Contains("Tester")).PerformClick()
                 Dim fin = Date.Now.AddSeconds(20)

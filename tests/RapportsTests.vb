@@ -4,10 +4,6 @@ Imports System.Threading
 ''' <summary>Rapport → frmRequetes sur des ventes faites par l'écran de vente : les 18 rapports, export CSV, suppression d'une vente, export et impression des factures d'un client.</summary>
 Public Class RapportsTests
 
-    Private Shared Function Unique(prefixe As String) As String
-        Return prefixe & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     ''' <summary>A card sale through the sale screen, to that client when one is named (picked in the client search); returns its invoice number.</summary>
     Private Shared Function VendreA(code As String, quantite As Decimal, Optional client As String = Nothing) As String
         Using dlg As New DialoguesAuto With {.Reponse = Function(t) If(t.Contains("imprimer"), DialogResult.No, DialogResult.Yes)}

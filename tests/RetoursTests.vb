@@ -3,12 +3,12 @@ Public Class RetoursTests
 
     ''' <summary>Searches the invoice by number, types the quantity to return, the reason and the mode, then confirms.</summary>
     Private Shared Sub Retourner(frm As FrmRetours, numero As String, qte As Decimal, mode As String)
-        DevisTests.Champ(Of TextBox)(frm, "txtRecherche").Text = numero
-        DevisTests.Champ(Of Button)(frm, "btnRechercher").PerformClick()
-        DevisTests.Champ(Of DataGridView)(frm, "dgvLignes").Rows(0).Cells("QtéÀRetourner").Value = qte
-        DevisTests.Champ(Of TextBox)(frm, "txtMotif").Text = "Rame froissée"
-        DevisTests.Champ(Of ComboBox)(frm, "cmbMode").SelectedItem = mode
-        DevisTests.Champ(Of Button)(frm, "btnValider").PerformClick()
+        Champ(Of TextBox)(frm, "txtRecherche").Text = numero
+        Champ(Of Button)(frm, "btnRechercher").PerformClick()
+        Champ(Of DataGridView)(frm, "dgvLignes").Rows(0).Cells("QtéÀRetourner").Value = qte
+        Champ(Of TextBox)(frm, "txtMotif").Text = "Rame froissée"
+        Champ(Of ComboBox)(frm, "cmbMode").SelectedItem = mode
+        Champ(Of Button)(frm, "btnValider").PerformClick()
     End Sub
 
     Private Shared Function Vente(code As String) As DataRow
@@ -45,7 +45,7 @@ Public Class RetoursTests
             Assert.Contains(r("numero_retour").ToString(), IO.File.ReadAllText(avoir))
             IO.File.Delete(avoir)
 
-            Assert.DoesNotContain("Réduction du solde crédit", DevisTests.Champ(Of ComboBox)(frm, "cmbMode").Items.Cast(Of String)())
+            Assert.DoesNotContain("Réduction du solde crédit", Champ(Of ComboBox)(frm, "cmbMode").Items.Cast(Of String)())
             Retourner(frm, numero, 1, "Espèces")
             Assert.Contains(dlg.Messages, Function(m) m.Contains("dépasse la quantité restante"))
             Assert.Equal(1L, CLng(Scalar("SELECT COUNT(*) FROM retours_vente WHERE id_facture = @f", LocalDB.P("@f", v("id_facture")))))

@@ -145,7 +145,7 @@ Public Class SyncTests
         Dim idFacture = CLng(TestSupport.Scalar("SELECT MAX(id_facture) FROM factures")) + 1000000
         Dim idLigne = CLng(TestSupport.Scalar("SELECT MAX(id_ligne) FROM lignes_facture")) + 1000000
         Dim lm = Maintenant()
-        Cloud("INSERT INTO factures (id_facture, numero_facture, id_utilisateur, statut, montant_ttc, last_modified, is_deleted) VALUES (@0, @1, 1, 'payée', 450, @2, 0)",
+        Cloud("INSERT INTO factures (id_facture, numero_facture, id_utilisateur, statut, montant_ht, montant_tva, montant_ttc, last_modified, is_deleted) VALUES (@0, @1, 1, 'payée', 450, 0, 450, @2, 0)",
               idFacture, "P2-" & idFacture, lm)
         Cloud("INSERT INTO lignes_facture (id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc, last_modified, is_deleted) VALUES (@0, @1, @2, 3, 150, 0, 450, 0, 450, @3, 0)",
               idLigne, idFacture, idProduit, lm)

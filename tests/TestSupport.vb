@@ -54,6 +54,16 @@ Public Module TestSupport
         End Try
     End Function
 
+    ''' <summary>A private field of a screen built in code (its controls have no Name).</summary>
+    Public Function Champ(Of T)(cible As Object, nom As String) As T
+        Return DirectCast(cible.GetType().GetField(nom, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(cible), T)
+    End Function
+
+    ''' <summary>A control and all the controls inside it.</summary>
+    Public Function Tous(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Tous(x)))
+    End Function
+
     ''' <summary>A control of a form, found by name at any depth.</summary>
     Public Function Ctl(Of T As Control)(parent As Control, nom As String) As T
         Return DirectCast(parent.Controls.Find(nom, True).First(), T)

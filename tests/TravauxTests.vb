@@ -21,7 +21,7 @@ Public Class TravauxTests
         Assert.Equal("commande -", Travail(id))
         Using dlg As New DialoguesAuto, main As New Form1()
             Dim frm = DevisTests.Ecran(Of FrmTravaux)(main, main.btnMenuTravaux)
-            Dim dgv = DevisTests.Champ(Of DataGridView)(frm, "dgvTravaux")
+            Dim dgv = Champ(Of DataGridView)(frm, "dgvTravaux")
             Dim cliquer = Sub(texte As String)
                               DevisTests.Selectionner(dgv, "id_facture", id)
                               DevisTests.Trouver(Of Button)(frm, texte).PerformClick()
