@@ -123,9 +123,9 @@ Public Class FrmActivation
 
         ' Detached while assigning Text so the assignment does not re-enter this handler.
         RemoveHandler txtKey.TextChanged, AddressOf TxtKey_TextChanged
-        ' The caret is kept at its previous index, clamped to the new length so it never points
-        ' past the reformatted text.
-        Dim caretPos As Integer = Math.Min(sb.Length, txtKey.SelectionStart)
+        ' A caret at the end (typing) stays at the end; elsewhere it keeps its previous index,
+        ' clamped to the new length so it never points past the reformatted text.
+        Dim caretPos As Integer = If(txtKey.SelectionStart >= txtKey.Text.Length, sb.Length, Math.Min(sb.Length, txtKey.SelectionStart))
         txtKey.Text = sb.ToString()
         txtKey.SelectionStart = Math.Min(caretPos, txtKey.Text.Length)
         AddHandler txtKey.TextChanged, AddressOf TxtKey_TextChanged
