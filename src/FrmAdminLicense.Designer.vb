@@ -84,9 +84,9 @@ Partial Class FrmAdminLicense
         statusBar.Items.AddRange({lblStatusMsg, New ToolStripStatusLabel With {.Spring = True}, lblStatsCounts})
         Me.Controls.Add(statusBar)
 
-        Me.Controls.SetChildIndex(pnlHeader,     0)
+        Me.Controls.SetChildIndex(pnlHeader,     2)
         Me.Controls.SetChildIndex(pnlConnection, 1)
-        Me.Controls.SetChildIndex(pnlMain,       2)
+        Me.Controls.SetChildIndex(pnlMain,       0)
         Me.Controls.SetChildIndex(statusBar,     3)
     End Sub
 
