@@ -3,6 +3,7 @@
 # The tests use the program's own database folder; they run in a private mount namespace where that
 # folder is a fresh empty one, so a real database on this machine is never touched.
 set -euo pipefail
+export PATH="$PATH:/usr/sbin:/sbin"
 cd "$(dirname "$0")/.."
 root=$PWD
 
@@ -16,7 +17,8 @@ fi
 bash "$root/stubs/cloud-db.sh"
 
 # Printer stand-in: CUPS with a PDF queue that is the default printer (PDFs land in ~/PDF).
-if ! lpstat -r >/dev/null 2>&1; then cupsd; sleep 1; fi
+pgrep -x cupsd >/dev/null || cupsd
+for _ in $(seq 20); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.5; done
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
 lpadmin -d PDF
 
