@@ -548,7 +548,7 @@ Public Class frmAccueil
                 SELECT p.nom_produit AS Produit,
                        SUM(lf.quantite) AS Quantite
                 FROM produits p
-                JOIN lignes_facture lf ON p.id_produit = lf.id_produit
+                JOIN lignes_facture lf ON p.id_produit = lf.id_produit AND lf.is_deleted = 0
                 JOIN factures f ON lf.id_facture = f.id_facture
                 WHERE f.statut IN ('validée','payée')
                   AND date(f.date_facture) >= date('now', '-30 days')" & FiltreCaisse("f") & "
@@ -620,8 +620,8 @@ Public Class frmAccueil
                        COALESCE(SUM(lf.montant_ttc), 0) AS Montant
                 FROM categories c
                 LEFT JOIN produits p ON c.id_categorie = p.id_categorie
-                LEFT JOIN lignes_facture lf ON p.id_produit = lf.id_produit
-                LEFT JOIN factures f ON lf.id_facture = f.id_facture
+                LEFT JOIN lignes_facture lf ON p.id_produit = lf.id_produit AND lf.is_deleted = 0
+                JOIN factures f ON lf.id_facture = f.id_facture
                     AND f.statut IN ('validée','payée')
                     AND date(f.date_facture) >= date('now', '-30 days')" & FiltreCaisse("f") & "
                 GROUP BY c.id_categorie, c.nom_categorie

@@ -31,7 +31,7 @@ Partial Public Class frmRequetes
             f.mode_paiement AS Mode_Paiement
         FROM factures f
         LEFT JOIN clients c ON f.id_client = c.id_client
-        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture
+        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture AND lf.is_deleted = 0
         LEFT JOIN " & RapportsSql.SqlRetoursParFacture() & " ret ON ret.id_facture = f.id_facture
         WHERE f.statut IN ('validée','payée')
           AND date(f.date_facture) = date('now')
@@ -86,7 +86,7 @@ Partial Public Class frmRequetes
             f.mode_paiement AS Mode_Paiement
         FROM factures f
         LEFT JOIN clients c ON f.id_client = c.id_client
-        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture
+        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture AND lf.is_deleted = 0
         LEFT JOIN " & RapportsSql.SqlRetoursParFacture() & " ret ON ret.id_facture = f.id_facture
         WHERE f.statut IN ('validée','payée')
           AND strftime('%Y%W', f.date_facture) = strftime('%Y%W', 'now')
@@ -132,7 +132,7 @@ Partial Public Class frmRequetes
             f.mode_paiement AS Mode_Paiement
         FROM factures f
         LEFT JOIN clients c ON f.id_client = c.id_client
-        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture
+        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture AND lf.is_deleted = 0
         LEFT JOIN " & RapportsSql.SqlRetoursParFacture() & " ret ON ret.id_facture = f.id_facture
         WHERE f.statut IN ('validée','payée')
           AND strftime('%Y-%m', f.date_facture) = strftime('%Y-%m', 'now')
@@ -176,7 +176,7 @@ Partial Public Class frmRequetes
             f.mode_paiement AS Mode_Paiement
         FROM factures f
         LEFT JOIN clients c ON f.id_client = c.id_client
-        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture
+        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture AND lf.is_deleted = 0
         LEFT JOIN " & RapportsSql.SqlRetoursParFacture() & " ret ON ret.id_facture = f.id_facture
         WHERE f.statut IN ('validée','payée')
           AND strftime('%Y', f.date_facture) = strftime('%Y', 'now')
@@ -221,7 +221,7 @@ Partial Public Class frmRequetes
             CAST(strftime('%m', f.date_facture) AS INTEGER) AS Mois
         FROM factures f
         LEFT JOIN clients c ON f.id_client = c.id_client
-        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture
+        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture AND lf.is_deleted = 0
         LEFT JOIN " & RapportsSql.SqlRetoursParFacture() & " ret ON ret.id_facture = f.id_facture
         WHERE f.statut IN ('validée','payée')
         GROUP BY f.id_facture, f.numero_facture, c.nom, c.prenom,
@@ -306,7 +306,7 @@ Partial Public Class frmRequetes
             f.mode_paiement AS Mode_Paiement
         FROM factures f
         JOIN clients c ON f.id_client = c.id_client
-        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture
+        LEFT JOIN lignes_facture lf ON f.id_facture = lf.id_facture AND lf.is_deleted = 0
         LEFT JOIN " & RapportsSql.SqlRetoursParFacture() & " ret ON ret.id_facture = f.id_facture
         WHERE f.statut IN ('validée','payée')
           AND " & SqlFiltreClient() & "
@@ -476,7 +476,7 @@ Partial Public Class frmRequetes
                 COUNT(DISTINCT f.id_facture) AS Nombre_Ventes
             FROM produits p
             JOIN categories c      ON p.id_categorie = c.id_categorie
-            JOIN lignes_facture lf ON p.id_produit   = lf.id_produit
+            JOIN lignes_facture lf ON p.id_produit   = lf.id_produit AND lf.is_deleted = 0
             JOIN factures f        ON lf.id_facture  = f.id_facture
             LEFT JOIN " & RapportsSql.SqlRetoursParLigne() & " lret ON lret.id_ligne_facture = lf.id_ligne
             WHERE f.statut IN ('validée','payée')
@@ -519,7 +519,7 @@ Partial Public Class frmRequetes
                 FROM lignes_facture lf
                 JOIN factures f ON lf.id_facture = f.id_facture
                 LEFT JOIN " & RapportsSql.SqlRetoursParLigne() & " lret ON lret.id_ligne_facture = lf.id_ligne
-                WHERE f.statut IN ('validée','payée')
+                WHERE f.statut IN ('validée','payée') AND lf.is_deleted = 0
                   AND date(f.date_facture) BETWEEN @debut AND @fin
                 GROUP BY lf.id_produit
             ) v ON v.id_produit = p.id_produit
