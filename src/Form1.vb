@@ -116,6 +116,7 @@ Public Class Form1
         ' The child's own designer minimum size or scroll area could otherwise keep it larger than
         ' the panel. Clearing both and setting Bounds to the panel's client area makes it fit
         ' before layout runs.
+        childForm.AutoScrollPosition = Point.Empty   ' Mono garde le défilement vers le contrôle focalisé
         childForm.MinimumSize = Size.Empty
         childForm.AutoScrollMinSize = Size.Empty
         childForm.Bounds = PnlContent.ClientRectangle

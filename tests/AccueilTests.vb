@@ -26,6 +26,7 @@ Public Class AccueilTests
             Ctl(Of Button)(f, "IconButtonHome").PerformClick()
             Dim acc = ImpressionTests.Ecran(Of frmAccueil)(f)
 
+            Assert.Equal(0, acc.DisplayRectangle.X)   ' rouvert depuis le menu, il n'est pas défilé vers « Actualiser »
             Assert.Equal(factures + 1, CInt(acc.lblFacturesJour.Text))
             Assert.Equal(ventes + 48000D, Montant(acc.lblVentesJour))
             Dim carte = acc.FlowTopProduits.Controls.Cast(Of Control)().First(Function(c) c.Controls(0).Text = "Produit " & code)

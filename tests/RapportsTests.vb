@@ -148,10 +148,11 @@ Public Class RapportsTests
         CreerProduit(code, 2500, 5)
         Dim numero = VendreA(code, 1, client)
         Dim chemin = Path.Combine(Path.GetTempPath(), Unique("factures") & ".html")
+        Dim choix = "PDF"
         Using dlg As New DialoguesAuto With {.Reponse = Function(t) If(t.Contains("ouvrir"), DialogResult.No, DialogResult.Yes)}
             dlg.Fenetre = Sub(f)
                               If f.Text = "Exporter les factures" Then
-                                  f.Controls.OfType(Of RadioButton)().First(Function(r) r.Text.StartsWith("HTML")).Checked = True
+                                  f.Controls.OfType(Of RadioButton)().First(Function(r) r.Text.StartsWith(choix)).Checked = True
                                   f.AcceptButton.PerformClick()
                               Else
                                   EnregistrerSous(f, chemin)
@@ -159,6 +160,10 @@ Public Class RapportsTests
                           End Sub
             SurRapports(Sub(frm)
                             Executer(frm, 17, client)
+                            ' PDF sans l'imprimante « Microsoft Print to PDF » (Linux) : renvoyé au HTML, sans dialogue d'enregistrement.
+                            Bouton(frm, "Export PDF / HTML").PerformClick()
+                            Assert.Contains(dlg.Messages, Function(t) t.Contains("introuvable sur ce poste"))
+                            choix = "HTML"
                             Bouton(frm, "Export PDF / HTML").PerformClick()
                         End Sub)
             Assert.Contains(dlg.Messages, Function(t) t.StartsWith("1 facture(s) exportée(s)"))

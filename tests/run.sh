@@ -7,10 +7,10 @@ export PATH="$PATH:/usr/sbin:/sbin"
 cd "$(dirname "$0")/.."
 root=$PWD
 
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v mariadbd >/dev/null || ! command -v cupsd >/dev/null; then
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v mariadbd >/dev/null || ! command -v cupsd >/dev/null || ! fc-list | grep -q Symbola; then
   export DEBIAN_FRONTEND=noninteractive
   apt-get update -q
-  apt-get install -y -q mono-complete xvfb xauth mariadb-server cups printer-driver-cups-pdf poppler-utils
+  apt-get install -y -q mono-complete xvfb xauth mariadb-server cups printer-driver-cups-pdf poppler-utils fonts-symbola
 fi
 
 # Cloud database stand-in: MariaDB on 127.0.0.1:3306, database evnofen_cloud, user evnofen/evnofen.
