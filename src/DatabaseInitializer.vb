@@ -1352,13 +1352,14 @@ Public Module DatabaseInitializer
         Using cnSqlite = LocalDB.OpenConnection()
             Using tx = cnSqlite.BeginTransaction()
                 ' Tables are imported parents first: categories and fournisseurs before produits,
-                ' utilisateurs and clients before factures, and factures before their lines and
-                ' payments. Each INSERT OR REPLACE deletes any local row sharing the key or a
-                ' unique value and then inserts the MySQL row. Columns not listed, such as
+                ' utilisateurs and clients before factures, and factures before their payments;
+                ' invoice lines come first (see below). Each INSERT OR REPLACE deletes any local row
+                ' sharing the key or a unique value and then inserts the MySQL row. Columns not listed, such as
                 ' last_modified and is_deleted, therefore take their defaults again.
                 Try
-                    ' Désactiver temporairement les FK pour l'import
-                    ExecDDL(cnSqlite, tx, "PRAGMA foreign_keys = OFF")
+                    ' Clés étrangères vérifiées au COMMIT (foreign_keys = OFF est sans effet dans une
+                    ' transaction) : les lignes de facture arrivent avant leurs parents
+                    ExecDDL(cnSqlite, tx, "PRAGMA defer_foreign_keys = ON")
 
                     ' ─── Import boutique_info ───
                     ImportTable(cnSqlite, tx, "boutique_info",
@@ -1390,6 +1391,14 @@ Public Module DatabaseInitializer
                         "INSERT OR REPLACE INTO clients (id_client, type_client, nom, prenom, societe, rccm, ifu, contact_societe, email, telephone, telephone2, adresse, ville, code_postal, pays, date_creation, date_modification, fidelite_points, remise_habituelle, plafond_credit, notes, est_actif) VALUES (@id_client,@type_client,@nom,@prenom,@societe,@rccm,@ifu,@contact_societe,@email,@telephone,@telephone2,@adresse,@ville,@code_postal,@pays,@date_creation,@date_modification,@fidelite_points,@remise_habituelle,@plafond_credit,@notes,@est_actif)",
                         {"id_client", "type_client", "nom", "prenom", "societe", "rccm", "ifu", "contact_societe", "email", "telephone", "telephone2", "adresse", "ville", "code_postal", "pays", "date_creation", "date_modification", "fidelite_points", "remise_habituelle", "plafond_credit", "notes", "est_actif"})
 
+                    ' ─── Import lignes_facture ───
+                    ' Avant produits et factures : trg_stock_sortie ne trouve encore ni le produit ni la
+                    ' facture, dont le stock (déjà net des ventes) et les totaux (remise) viennent tels quels.
+                    ImportTable(cnSqlite, tx, "lignes_facture",
+                        "SELECT id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc FROM lignes_facture",
+                        "INSERT OR REPLACE INTO lignes_facture (id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc) VALUES (@id_ligne,@id_facture,@id_produit,@quantite,@prix_unitaire,@taux_tva,@montant_ht,@montant_tva,@montant_ttc)",
+                        {"id_ligne", "id_facture", "id_produit", "quantite", "prix_unitaire", "taux_tva", "montant_ht", "montant_tva", "montant_ttc"})
+
                     ' ─── Import produits ───
                     ImportTable(cnSqlite, tx, "produits",
                         "SELECT id_produit, id_categorie, id_fournisseur, code_produit, nom_produit, description, prix_achat, prix_vente, taux_tva, unite_mesure, stock_actuel, stock_minimum, perissable, date_peremption, date_creation, actif FROM produits",
@@ -1401,12 +1410,6 @@ Public Module DatabaseInitializer
                         "SELECT id_facture, numero_facture, id_client, id_utilisateur, date_facture, date_echeance, statut, mode_paiement, montant_ht, montant_tva, montant_ttc, remise, notes FROM factures",
                         "INSERT OR REPLACE INTO factures (id_facture, numero_facture, id_client, id_utilisateur, date_facture, date_echeance, statut, mode_paiement, montant_ht, montant_tva, montant_ttc, remise, notes) VALUES (@id_facture,@numero_facture,@id_client,@id_utilisateur,@date_facture,@date_echeance,@statut,@mode_paiement,@montant_ht,@montant_tva,@montant_ttc,@remise,@notes)",
                         {"id_facture", "numero_facture", "id_client", "id_utilisateur", "date_facture", "date_echeance", "statut", "mode_paiement", "montant_ht", "montant_tva", "montant_ttc", "remise", "notes"})
-
-                    ' ─── Import lignes_facture ───
-                    ImportTable(cnSqlite, tx, "lignes_facture",
-                        "SELECT id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc FROM lignes_facture",
-                        "INSERT OR REPLACE INTO lignes_facture (id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc) VALUES (@id_ligne,@id_facture,@id_produit,@quantite,@prix_unitaire,@taux_tva,@montant_ht,@montant_tva,@montant_ttc)",
-                        {"id_ligne", "id_facture", "id_produit", "quantite", "prix_unitaire", "taux_tva", "montant_ht", "montant_tva", "montant_ttc"})
 
                     ' ─── Import paiements ───
                     ImportTable(cnSqlite, tx, "paiements",

@@ -215,6 +215,26 @@ Public Class SyncTests
         Assert.Equal("ok", SyncService.GetSyncHistory(1).Rows(0)("statut"))
     End Function
 
+    ' Premier démarrage d'un nouveau poste (base absente, cloud joignable) : DatabaseInitializer
+    ' importe le cloud. Le stock importé est déjà net des ventes, et une facture garde sa remise.
+    <Fact>
+    Public Async Function PremierDemarrage_ImporteLeCloud_SansDecompterLesVentesDeuxFois() As Task
+        Dim idProduit = NouveauProduit(10)
+        Dim idFacture = NouvelleVente(idProduit, 2)
+        TestSupport.Exec("UPDATE factures SET remise = 50, montant_ttc = montant_ttc - 50 WHERE id_facture = @id", LocalDB.P("@id", idFacture))
+        Assert.True((Await Synchroniser()).ok)
+
+        SqliteConnection.ClearAllPools()
+        For Each f In IO.Directory.GetFiles(IO.Path.GetDirectoryName(LocalDB.DbPath), IO.Path.GetFileName(LocalDB.DbPath) & "*")
+            IO.File.Delete(f)
+        Next
+        DatabaseInitializer.Initialize()
+
+        Assert.Equal(8.0, Stock(idProduit))
+        Assert.Equal(250.0, CDbl(TestSupport.Scalar("SELECT montant_ttc FROM factures WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
+        Assert.Equal(2.0, CDbl(TestSupport.Scalar("SELECT quantite FROM lignes_facture WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
+    End Function
+
     ''' <summary>
     ''' FrmSync comme Form1 l'affiche puis le remplace (Dispose) : « Synchroniser maintenant », le
     ''' journal, l'historique et la case de synchronisation automatique ; le service survit à l'écran.
