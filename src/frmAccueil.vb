@@ -214,11 +214,11 @@ Public Class frmAccueil
         If fc = "" Then
             ' Mode coopérative : caisse unique consolidée
             sqlCaisse = "(SELECT COALESCE(SUM(montant), 0) FROM paiements
-                              WHERE date(date_paiement) = date('now'))"
+                              WHERE date(date_paiement) = date('now') AND is_deleted = 0)"
         Else
             sqlCaisse = "(SELECT COALESCE(SUM(p.montant), 0) FROM paiements p
                               JOIN factures ON factures.id_facture = p.id_facture
-                              WHERE date(p.date_paiement) = date('now')" & fc & ")"
+                              WHERE date(p.date_paiement) = date('now') AND p.is_deleted = 0" & fc & ")"
         End If
 
         ' Returns one row with one column per tile. Every aggregate is wrapped in COALESCE, so an

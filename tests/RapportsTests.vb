@@ -105,6 +105,13 @@ Public Class RapportsTests
         PreparerBase()
         Dim code = Unique("RP-SUP-")
         Dim id = CreerProduit(code, 1000, 10)
+        Dim caisseDuJour = Function()
+                               Using dlg As New DialoguesAuto, f1 As New Form1()
+                                   f1.Show()
+                                   Return ImpressionTests.Ecran(Of frmAccueil)(f1).lblCaisseJour.Text
+                               End Using
+                           End Function
+        Dim caisseAvant = caisseDuJour()
         Dim numero = VendreA(code, 3)
         Dim menuPour = Function(frm As frmRequetes) As ContextMenuStrip
                            Executer(frm, 0)
@@ -137,6 +144,8 @@ Public Class RapportsTests
         Assert.Equal(10D, CDec(Scalar("SELECT stock_actuel FROM produits WHERE id_produit = @p", LocalDB.P("@p", id))))
         Assert.Equal("annulée/1/1", Scalar("SELECT f.statut || '/' || f.is_deleted || '/' || p.is_deleted FROM factures f " &
                                             "JOIN paiements p ON p.id_facture = f.id_facture WHERE f.numero_facture = @n", LocalDB.P("@n", numero)))
+        ' Son paiement annulé ne compte plus dans la caisse du jour de l'accueil.
+        Assert.Equal(caisseAvant, caisseDuJour())
     End Sub
 
     ' Factures d'un client → Export PDF / HTML, format HTML : un fichier avec ses factures.
