@@ -1354,8 +1354,8 @@ Public Module DatabaseInitializer
                 ' Tables are imported parents first: categories and fournisseurs before produits,
                 ' utilisateurs and clients before factures, and factures before their payments;
                 ' invoice lines come first (see below). Each INSERT OR REPLACE deletes any local row
-                ' sharing the key or a unique value and then inserts the MySQL row. Columns not listed, such as
-                ' last_modified and is_deleted, therefore take their defaults again.
+                ' sharing the key or a unique value and then inserts the MySQL row. Columns not
+                ' listed, such as last_modified and is_deleted, therefore take their defaults again.
                 Try
                     ' Clés étrangères vérifiées au COMMIT (foreign_keys = OFF est sans effet dans une
                     ' transaction) : les lignes de facture arrivent avant leurs parents

@@ -126,24 +126,22 @@ Public Class ModifierVenteTests
         Dim numero = CreerVente(Date.UtcNow.ToString("yyyy-MM-dd HH:mm:ss"), 0D, (pA, 1D, 1000D), (pB, 2D, 500D))
         Using frm As New FrmModifierVente(numero)
             frm.Show()
-            TestSupport.Ctl(Of DataGridView)(frm, "dgvLignes").CurrentCell = TestSupport.Ctl(Of DataGridView)(frm, "dgvLignes").Rows(1).Cells("colProduit")
+            Dim dgv = TestSupport.Ctl(Of DataGridView)(frm, "dgvLignes")
+            dgv.CurrentCell = dgv.Rows(1).Cells("colProduit")
             TestSupport.Ctl(Of Button)(frm, "btnRetirerLigne").PerformClick()
             TestSupport.Ctl(Of Button)(frm, "btnEnregistrer").PerformClick()
         End Using
 
-        Using f1 As New Form1()
-            f1.Show()
-            f1.IconButtonRapport.PerformClick()
-            Dim rap = DirectCast(f1.PnlContent.Controls(0), frmRequetes)
-            Dim lignes = Function(index As Integer)
-                             rap.cmbTypeRequete.SelectedIndex = index
-                             rap.btnExecuter.PerformClick()
-                             Return rap.dgvResultats.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).ToList()
-                         End Function
-            Assert.Equal(1L, Convert.ToInt64(lignes(0).Single(Function(r) CStr(r.Cells("Num_Facture").Value) = numero).Cells("Nb_Articles").Value))
-            Assert.DoesNotContain(lignes(9), Function(r) CStr(r.Cells("Code").Value) = codeB)
-            Assert.Equal(0D, Convert.ToDecimal(lignes(16).Single(Function(r) CStr(r.Cells("Code").Value) = codeB).Cells("Quantite_Vendue").Value))
-        End Using
+        RapportsTests.SurRapports(
+            Sub(rap)
+                Dim lignes = Function(index As Integer)
+                                 RapportsTests.Executer(rap, index)
+                                 Return rap.dgvResultats.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).ToList()
+                             End Function
+                Assert.Equal(1L, Convert.ToInt64(lignes(0).Single(Function(r) CStr(r.Cells("Num_Facture").Value) = numero).Cells("Nb_Articles").Value))
+                Assert.DoesNotContain(lignes(9), Function(r) CStr(r.Cells("Code").Value) = codeB)
+                Assert.Equal(0D, Convert.ToDecimal(lignes(16).Single(Function(r) CStr(r.Cells("Code").Value) = codeB).Cells("Quantite_Vendue").Value))
+            End Sub)
     End Sub
 
 End Class

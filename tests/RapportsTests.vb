@@ -27,7 +27,7 @@ Public Class RapportsTests
     End Function
 
     ''' <summary>Opens the reports screen from Form1's "Rapport" menu and hands it to faire.</summary>
-    Private Shared Sub SurRapports(faire As Action(Of frmRequetes))
+    Friend Shared Sub SurRapports(faire As Action(Of frmRequetes))
         Using f1 As New Form1()
             f1.Show()
             f1.IconButtonRapport.PerformClick()
@@ -36,7 +36,7 @@ Public Class RapportsTests
         End Using
     End Sub
 
-    Private Shared Sub Executer(frm As frmRequetes, index As Integer, Optional recherche As String = "")
+    Friend Shared Sub Executer(frm As frmRequetes, index As Integer, Optional recherche As String = "")
         frm.cmbTypeRequete.SelectedIndex = index
         frm.txtRecherche.Text = recherche
         frm.btnExecuter.PerformClick()
