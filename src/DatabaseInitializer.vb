@@ -1351,11 +1351,12 @@ Public Module DatabaseInitializer
         ' copying on error.
         Using cnSqlite = LocalDB.OpenConnection()
             Using tx = cnSqlite.BeginTransaction()
-                ' Tables are imported parents first: categories and fournisseurs before produits,
-                ' utilisateurs and clients before factures, and factures before their payments;
-                ' invoice lines come first (see below). Each INSERT OR REPLACE deletes any local row
-                ' sharing the key or a unique value and then inserts the MySQL row. Columns not
-                ' listed, such as last_modified and is_deleted, therefore take their defaults again.
+                ' Tables are imported parents first: categories, fournisseurs and consommables before
+                ' produits, utilisateurs and clients before factures, and factures before their
+                ' payments; invoice lines come first (see below). Each INSERT OR REPLACE deletes any
+                ' local row sharing the key or a unique value and then inserts the MySQL row.
+                ' last_modified, not listed, takes the time of the import: SyncService pushes only
+                ' rows changed after the 'last_import_mysql' stamp written below.
                 Try
                     ' Clés étrangères vérifiées au COMMIT (foreign_keys = OFF est sans effet dans une
                     ' transaction) : les lignes de facture arrivent avant leurs parents
@@ -1363,65 +1364,71 @@ Public Module DatabaseInitializer
 
                     ' ─── Import boutique_info ───
                     ImportTable(cnSqlite, tx, "boutique_info",
-                        "SELECT id, nom_boutique, telephone, telephone2, email, adresse, ville, pays, rccm, ifu, message_remerciement, pied_de_page FROM boutique_info",
-                        "INSERT OR REPLACE INTO boutique_info (id, nom_boutique, telephone, telephone2, email, adresse, ville, pays, rccm, ifu, message_remerciement, pied_de_page) VALUES (@id,@nom_boutique,@telephone,@telephone2,@email,@adresse,@ville,@pays,@rccm,@ifu,@message_remerciement,@pied_de_page)",
-                        {"id", "nom_boutique", "telephone", "telephone2", "email", "adresse", "ville", "pays", "rccm", "ifu", "message_remerciement", "pied_de_page"})
+                        "SELECT id, nom_boutique, telephone, telephone2, email, adresse, ville, pays, rccm, ifu, message_remerciement, pied_de_page, facture_qrcode_actif, mode_multicaisse FROM boutique_info",
+                        "INSERT OR REPLACE INTO boutique_info (id, nom_boutique, telephone, telephone2, email, adresse, ville, pays, rccm, ifu, message_remerciement, pied_de_page, facture_qrcode_actif, mode_multicaisse) VALUES (@id,@nom_boutique,@telephone,@telephone2,@email,@adresse,@ville,@pays,@rccm,@ifu,@message_remerciement,@pied_de_page,@facture_qrcode_actif,@mode_multicaisse)",
+                        {"id", "nom_boutique", "telephone", "telephone2", "email", "adresse", "ville", "pays", "rccm", "ifu", "message_remerciement", "pied_de_page", "facture_qrcode_actif", "mode_multicaisse"})
 
                     ' ─── Import categories ───
                     ImportTable(cnSqlite, tx, "categories",
-                        "SELECT id_categorie, nom_categorie, description, date_creation FROM categories",
-                        "INSERT OR REPLACE INTO categories (id_categorie, nom_categorie, description, date_creation) VALUES (@id_categorie,@nom_categorie,@description,@date_creation)",
-                        {"id_categorie", "nom_categorie", "description", "date_creation"})
+                        "SELECT id_categorie, nom_categorie, description, date_creation, is_deleted FROM categories",
+                        "INSERT OR REPLACE INTO categories (id_categorie, nom_categorie, description, date_creation, is_deleted) VALUES (@id_categorie,@nom_categorie,@description,@date_creation,@is_deleted)",
+                        {"id_categorie", "nom_categorie", "description", "date_creation", "is_deleted"})
 
                     ' ─── Import fournisseurs ───
                     ImportTable(cnSqlite, tx, "fournisseurs",
-                        "SELECT id_fournisseur, nom_fournisseur, contact, telephone, email, adresse, ville, code_postal, pays, date_creation FROM fournisseurs",
-                        "INSERT OR REPLACE INTO fournisseurs (id_fournisseur, nom_fournisseur, contact, telephone, email, adresse, ville, code_postal, pays, date_creation) VALUES (@id_fournisseur,@nom_fournisseur,@contact,@telephone,@email,@adresse,@ville,@code_postal,@pays,@date_creation)",
-                        {"id_fournisseur", "nom_fournisseur", "contact", "telephone", "email", "adresse", "ville", "code_postal", "pays", "date_creation"})
+                        "SELECT id_fournisseur, nom_fournisseur, contact, telephone, email, adresse, ville, code_postal, pays, date_creation, is_deleted FROM fournisseurs",
+                        "INSERT OR REPLACE INTO fournisseurs (id_fournisseur, nom_fournisseur, contact, telephone, email, adresse, ville, code_postal, pays, date_creation, is_deleted) VALUES (@id_fournisseur,@nom_fournisseur,@contact,@telephone,@email,@adresse,@ville,@code_postal,@pays,@date_creation,@is_deleted)",
+                        {"id_fournisseur", "nom_fournisseur", "contact", "telephone", "email", "adresse", "ville", "code_postal", "pays", "date_creation", "is_deleted"})
 
                     ' ─── Import utilisateurs (remplace les lignes existantes de même clé) ───
                     ImportTable(cnSqlite, tx, "utilisateurs",
-                        "SELECT user_id, username, password, email, role, poste, create_at FROM utilisateurs",
-                        "INSERT OR REPLACE INTO utilisateurs (user_id, username, password, email, role, poste, create_at) VALUES (@user_id,@username,@password,@email,@role,@poste,@create_at)",
-                        {"user_id", "username", "password", "email", "role", "poste", "create_at"})
+                        "SELECT user_id, username, password, email, role, poste, create_at, is_deleted FROM utilisateurs",
+                        "INSERT OR REPLACE INTO utilisateurs (user_id, username, password, email, role, poste, create_at, is_deleted) VALUES (@user_id,@username,@password,@email,@role,@poste,@create_at,@is_deleted)",
+                        {"user_id", "username", "password", "email", "role", "poste", "create_at", "is_deleted"})
 
                     ' ─── Import clients ───
                     ImportTable(cnSqlite, tx, "clients",
-                        "SELECT id_client, type_client, nom, prenom, societe, rccm, ifu, contact_societe, email, telephone, telephone2, adresse, ville, code_postal, pays, date_creation, date_modification, fidelite_points, remise_habituelle, plafond_credit, notes, est_actif FROM clients",
-                        "INSERT OR REPLACE INTO clients (id_client, type_client, nom, prenom, societe, rccm, ifu, contact_societe, email, telephone, telephone2, adresse, ville, code_postal, pays, date_creation, date_modification, fidelite_points, remise_habituelle, plafond_credit, notes, est_actif) VALUES (@id_client,@type_client,@nom,@prenom,@societe,@rccm,@ifu,@contact_societe,@email,@telephone,@telephone2,@adresse,@ville,@code_postal,@pays,@date_creation,@date_modification,@fidelite_points,@remise_habituelle,@plafond_credit,@notes,@est_actif)",
-                        {"id_client", "type_client", "nom", "prenom", "societe", "rccm", "ifu", "contact_societe", "email", "telephone", "telephone2", "adresse", "ville", "code_postal", "pays", "date_creation", "date_modification", "fidelite_points", "remise_habituelle", "plafond_credit", "notes", "est_actif"})
+                        "SELECT id_client, type_client, nom, prenom, societe, rccm, ifu, contact_societe, email, telephone, telephone2, adresse, ville, code_postal, pays, date_creation, date_modification, fidelite_points, remise_habituelle, plafond_credit, notes, est_actif, is_deleted FROM clients",
+                        "INSERT OR REPLACE INTO clients (id_client, type_client, nom, prenom, societe, rccm, ifu, contact_societe, email, telephone, telephone2, adresse, ville, code_postal, pays, date_creation, date_modification, fidelite_points, remise_habituelle, plafond_credit, notes, est_actif, is_deleted) VALUES (@id_client,@type_client,@nom,@prenom,@societe,@rccm,@ifu,@contact_societe,@email,@telephone,@telephone2,@adresse,@ville,@code_postal,@pays,@date_creation,@date_modification,@fidelite_points,@remise_habituelle,@plafond_credit,@notes,@est_actif,@is_deleted)",
+                        {"id_client", "type_client", "nom", "prenom", "societe", "rccm", "ifu", "contact_societe", "email", "telephone", "telephone2", "adresse", "ville", "code_postal", "pays", "date_creation", "date_modification", "fidelite_points", "remise_habituelle", "plafond_credit", "notes", "est_actif", "is_deleted"})
+
+                    ' ─── Import consommables ───
+                    ImportTable(cnSqlite, tx, "consommables",
+                        "SELECT id_consommable, nom, unite, stock_actuel, seuil_alerte, chute_pourcent, largeur_rouleau, longueur_rouleau, unites_par_paquet, notes, actif, is_deleted FROM consommables",
+                        "INSERT OR REPLACE INTO consommables (id_consommable, nom, unite, stock_actuel, seuil_alerte, chute_pourcent, largeur_rouleau, longueur_rouleau, unites_par_paquet, notes, actif, is_deleted) VALUES (@id_consommable,@nom,@unite,@stock_actuel,@seuil_alerte,@chute_pourcent,@largeur_rouleau,@longueur_rouleau,@unites_par_paquet,@notes,@actif,@is_deleted)",
+                        {"id_consommable", "nom", "unite", "stock_actuel", "seuil_alerte", "chute_pourcent", "largeur_rouleau", "longueur_rouleau", "unites_par_paquet", "notes", "actif", "is_deleted"})
 
                     ' ─── Import lignes_facture ───
                     ' Avant produits et factures : trg_stock_sortie ne trouve encore ni le produit ni la
                     ' facture, dont le stock (déjà net des ventes) et les totaux (remise) viennent tels quels.
                     ImportTable(cnSqlite, tx, "lignes_facture",
-                        "SELECT id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc FROM lignes_facture",
-                        "INSERT OR REPLACE INTO lignes_facture (id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc) VALUES (@id_ligne,@id_facture,@id_produit,@quantite,@prix_unitaire,@taux_tva,@montant_ht,@montant_tva,@montant_ttc)",
-                        {"id_ligne", "id_facture", "id_produit", "quantite", "prix_unitaire", "taux_tva", "montant_ht", "montant_tva", "montant_ttc"})
+                        "SELECT id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc, remise, largeur, hauteur, is_deleted FROM lignes_facture",
+                        "INSERT OR REPLACE INTO lignes_facture (id_ligne, id_facture, id_produit, quantite, prix_unitaire, taux_tva, montant_ht, montant_tva, montant_ttc, remise, largeur, hauteur, is_deleted) VALUES (@id_ligne,@id_facture,@id_produit,@quantite,@prix_unitaire,@taux_tva,@montant_ht,@montant_tva,@montant_ttc,@remise,@largeur,@hauteur,@is_deleted)",
+                        {"id_ligne", "id_facture", "id_produit", "quantite", "prix_unitaire", "taux_tva", "montant_ht", "montant_tva", "montant_ttc", "remise", "largeur", "hauteur", "is_deleted"})
 
                     ' ─── Import produits ───
                     ImportTable(cnSqlite, tx, "produits",
-                        "SELECT id_produit, id_categorie, id_fournisseur, code_produit, nom_produit, description, prix_achat, prix_vente, taux_tva, unite_mesure, stock_actuel, stock_minimum, perissable, date_peremption, date_creation, actif FROM produits",
-                        "INSERT OR REPLACE INTO produits (id_produit, id_categorie, id_fournisseur, code_produit, nom_produit, description, prix_achat, prix_vente, taux_tva, unite_mesure, stock_actuel, stock_minimum, perissable, date_peremption, date_creation, actif) VALUES (@id_produit,@id_categorie,@id_fournisseur,@code_produit,@nom_produit,@description,@prix_achat,@prix_vente,@taux_tva,@unite_mesure,@stock_actuel,@stock_minimum,@perissable,@date_peremption,@date_creation,@actif)",
-                        {"id_produit", "id_categorie", "id_fournisseur", "code_produit", "nom_produit", "description", "prix_achat", "prix_vente", "taux_tva", "unite_mesure", "stock_actuel", "stock_minimum", "perissable", "date_peremption", "date_creation", "actif"})
+                        "SELECT id_produit, id_categorie, id_fournisseur, code_produit, nom_produit, description, prix_achat, prix_vente, taux_tva, unite_mesure, stock_actuel, stock_minimum, perissable, date_peremption, date_creation, actif, type_produit, prix_m2, id_consommable, is_deleted FROM produits",
+                        "INSERT OR REPLACE INTO produits (id_produit, id_categorie, id_fournisseur, code_produit, nom_produit, description, prix_achat, prix_vente, taux_tva, unite_mesure, stock_actuel, stock_minimum, perissable, date_peremption, date_creation, actif, type_produit, prix_m2, id_consommable, is_deleted) VALUES (@id_produit,@id_categorie,@id_fournisseur,@code_produit,@nom_produit,@description,@prix_achat,@prix_vente,@taux_tva,@unite_mesure,@stock_actuel,@stock_minimum,@perissable,@date_peremption,@date_creation,@actif,@type_produit,@prix_m2,@id_consommable,@is_deleted)",
+                        {"id_produit", "id_categorie", "id_fournisseur", "code_produit", "nom_produit", "description", "prix_achat", "prix_vente", "taux_tva", "unite_mesure", "stock_actuel", "stock_minimum", "perissable", "date_peremption", "date_creation", "actif", "type_produit", "prix_m2", "id_consommable", "is_deleted"})
 
                     ' ─── Import factures ───
                     ImportTable(cnSqlite, tx, "factures",
-                        "SELECT id_facture, numero_facture, id_client, id_utilisateur, date_facture, date_echeance, statut, mode_paiement, montant_ht, montant_tva, montant_ttc, remise, notes FROM factures",
-                        "INSERT OR REPLACE INTO factures (id_facture, numero_facture, id_client, id_utilisateur, date_facture, date_echeance, statut, mode_paiement, montant_ht, montant_tva, montant_ttc, remise, notes) VALUES (@id_facture,@numero_facture,@id_client,@id_utilisateur,@date_facture,@date_echeance,@statut,@mode_paiement,@montant_ht,@montant_tva,@montant_ttc,@remise,@notes)",
-                        {"id_facture", "numero_facture", "id_client", "id_utilisateur", "date_facture", "date_echeance", "statut", "mode_paiement", "montant_ht", "montant_tva", "montant_ttc", "remise", "notes"})
+                        "SELECT id_facture, numero_facture, id_client, id_utilisateur, date_facture, date_echeance, statut, mode_paiement, montant_ht, montant_tva, montant_ttc, remise, notes, est_credit, solde_du, statut_travail, date_livraison_prevue, id_caisse, is_deleted FROM factures",
+                        "INSERT OR REPLACE INTO factures (id_facture, numero_facture, id_client, id_utilisateur, date_facture, date_echeance, statut, mode_paiement, montant_ht, montant_tva, montant_ttc, remise, notes, est_credit, solde_du, statut_travail, date_livraison_prevue, id_caisse, is_deleted) VALUES (@id_facture,@numero_facture,@id_client,@id_utilisateur,@date_facture,@date_echeance,@statut,@mode_paiement,@montant_ht,@montant_tva,@montant_ttc,@remise,@notes,@est_credit,@solde_du,@statut_travail,@date_livraison_prevue,@id_caisse,@is_deleted)",
+                        {"id_facture", "numero_facture", "id_client", "id_utilisateur", "date_facture", "date_echeance", "statut", "mode_paiement", "montant_ht", "montant_tva", "montant_ttc", "remise", "notes", "est_credit", "solde_du", "statut_travail", "date_livraison_prevue", "id_caisse", "is_deleted"})
 
                     ' ─── Import paiements ───
                     ImportTable(cnSqlite, tx, "paiements",
-                        "SELECT id_paiement, id_facture, montant, mode_paiement, date_paiement, reference, notes FROM paiements",
-                        "INSERT OR REPLACE INTO paiements (id_paiement, id_facture, montant, mode_paiement, date_paiement, reference, notes) VALUES (@id_paiement,@id_facture,@montant,@mode_paiement,@date_paiement,@reference,@notes)",
-                        {"id_paiement", "id_facture", "montant", "mode_paiement", "date_paiement", "reference", "notes"})
+                        "SELECT id_paiement, id_facture, montant, mode_paiement, date_paiement, reference, notes, montant_percu, montant_rendu, is_deleted FROM paiements",
+                        "INSERT OR REPLACE INTO paiements (id_paiement, id_facture, montant, mode_paiement, date_paiement, reference, notes, montant_percu, montant_rendu, is_deleted) VALUES (@id_paiement,@id_facture,@montant,@mode_paiement,@date_paiement,@reference,@notes,@montant_percu,@montant_rendu,@is_deleted)",
+                        {"id_paiement", "id_facture", "montant", "mode_paiement", "date_paiement", "reference", "notes", "montant_percu", "montant_rendu", "is_deleted"})
 
                     ' ─── Import mouvements_stock ───
                     ImportTable(cnSqlite, tx, "mouvements_stock",
-                        "SELECT id_mouvement, id_produit, type_mouvement, quantite, quantite_avant, quantite_apres, id_facture, id_utilisateur, date_mouvement, raison FROM mouvements_stock",
-                        "INSERT OR REPLACE INTO mouvements_stock (id_mouvement, id_produit, type_mouvement, quantite, quantite_avant, quantite_apres, id_facture, id_utilisateur, date_mouvement, raison) VALUES (@id_mouvement,@id_produit,@type_mouvement,@quantite,@quantite_avant,@quantite_apres,@id_facture,@id_utilisateur,@date_mouvement,@raison)",
-                        {"id_mouvement", "id_produit", "type_mouvement", "quantite", "quantite_avant", "quantite_apres", "id_facture", "id_utilisateur", "date_mouvement", "raison"})
+                        "SELECT id_mouvement, id_produit, type_mouvement, quantite, quantite_avant, quantite_apres, id_facture, id_utilisateur, date_mouvement, raison, is_deleted FROM mouvements_stock",
+                        "INSERT OR REPLACE INTO mouvements_stock (id_mouvement, id_produit, type_mouvement, quantite, quantite_avant, quantite_apres, id_facture, id_utilisateur, date_mouvement, raison, is_deleted) VALUES (@id_mouvement,@id_produit,@type_mouvement,@quantite,@quantite_avant,@quantite_apres,@id_facture,@id_utilisateur,@date_mouvement,@raison,@is_deleted)",
+                        {"id_mouvement", "id_produit", "type_mouvement", "quantite", "quantite_avant", "quantite_apres", "id_facture", "id_utilisateur", "date_mouvement", "raison", "is_deleted"})
 
                     ' Réactiver FK
                     ExecDDL(cnSqlite, tx, "PRAGMA foreign_keys = ON")
@@ -1429,7 +1436,7 @@ Public Module DatabaseInitializer
                     ' Mettre à jour la date d'import
                     ExecDDL(cnSqlite, tx, $"
                         INSERT OR REPLACE INTO _sync_meta (cle, valeur)
-                        VALUES ('last_import_mysql', '{DateTime.UtcNow:yyyy-MM-ddTHH:mm:ss}')")
+                        VALUES ('last_import_mysql', '{DateTime.UtcNow:yyyy-MM-ddTHH:mm:ss.fff}')")
 
                     ' Commits every imported table together with the last_import_mysql stamp,
                     ' which is written in UTC.

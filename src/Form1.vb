@@ -167,7 +167,7 @@ Public Class Form1
 
     Private Sub IconButtonClient_Click(sender As Object, e As EventArgs) Handles IconButtonClient.Click
         ActivateButton(sender)
-        AfficherFormulaire(New FrmRechercheClient())
+        AfficherFormulaire(New FrmRechercheClient With {.ModeSelection = False})
     End Sub
 
     Private Sub IconButtonLivraison_Click(sender As Object, e As EventArgs) Handles IconButtonLivraison.Click

@@ -703,7 +703,7 @@ Partial Class FrmParametresBoutique
         Me.lblSauvInfo.Name = "lblSauvInfo"
         Me.lblSauvInfo.Size = New System.Drawing.Size(500, 60)
         Me.lblSauvInfo.TabIndex = 8
-        Me.lblSauvInfo.Text = "Copie la base (chiffrée) dans Mes Documents\BrasavanPrint (créé au besoin)." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "À faire régulière" &
+        Me.lblSauvInfo.Text = "Copie la base (chiffrée) dans Mes Documents\ZalriVel (créé au besoin)." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "À faire régulière" &
     "ment : c'est votre filet de sécurité en cas de panne du PC." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Copiez ensuite ce dossier sur une clé USB ou un disque" &
     " externe."
         '

@@ -124,7 +124,7 @@ Public Class FrmParametresBoutique
             Dim rep = MessageBox.Show(
                 "✔ Sauvegarde réussie." & vbCrLf & vbCrLf &
                 "Fichier créé :" & vbCrLf & dest & vbCrLf & vbCrLf &
-                "Conseil : copiez régulièrement le dossier « BrasavanPrint » de Mes Documents " &
+                "Conseil : copiez régulièrement le dossier « ZalriVel » de Mes Documents " &
                 "sur une clé USB ou un disque externe." & vbCrLf & vbCrLf &
                 "Ouvrir le dossier des sauvegardes ?",
                 "Sauvegarde de la base", MessageBoxButtons.YesNo, MessageBoxIcon.Information)

@@ -237,15 +237,22 @@ Public Class FrmRechercheClient
         frm.ClientId = 0
         If frm.ShowDialog() = DialogResult.OK Then
             Dim id = frm.ClientId
-            ' Reloads without a filter and auto-selects the new client, closing with OK in either
-            ' mode. If the client falls outside the first 200 by name, the window stays open.
+            ' Reloads without a filter and auto-selects the new client: a selection dialog closes
+            ' with OK, the management screen stays open on it. If the client falls outside the
+            ' first 200 by name, the window stays open.
             ChargerClients()
             For Each item As ListViewItem In lstClients.Items
                 Dim c As ClientInfo = CType(item.Tag, ClientInfo)
                 If c.Id = id Then
                     ClientSelectionne = c
-                    Me.DialogResult = DialogResult.OK
-                    Me.Close()
+                    If ModeSelection Then
+                        Me.DialogResult = DialogResult.OK
+                        Me.Close()
+                    Else
+                        item.Selected = True
+                        lstClients.Select()
+                        item.EnsureVisible()
+                    End If
                     Exit Sub
                 End If
             Next

@@ -653,8 +653,11 @@ Public Class Frmproduits
                 Return  ' on a déjà rechargé la liste dans chaque branche
             End If
 
-            ' The list is reloaded after an update so the grid shows the edited values.
+            ' The list is reloaded after an update so the grid shows the edited values. Rebinding
+            ' the grid selects its first row and loads that product; the saved one is loaded back.
+            Dim idModifie = _produitId, statut = lblStatus.Text
             ChargerProduits(txtRecherche.Text)
+            ChargerProduit(idModifie) : lblStatus.Text = statut
 
         Catch ex As Exception
             ' A duplicate code is recognised by "UNIQUE" in the exception message, which SQLite

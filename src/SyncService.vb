@@ -9,7 +9,8 @@ Imports MySql.Data.MySqlClient
 ''' TABLES  : celles de PosteSeed.TABLES_A_DECALER. Chaque poste a son bloc d'IDs, les lignes se
 '''           correspondent donc par clé primaire. Côté cloud : mêmes tables et mêmes colonnes que
 '''           le schéma local, créées si elles manquent (CreerSchemaCloud).
-''' ENVOI   : lignes locales dont last_modified > _sync_meta 'last_push'.
+''' ENVOI   : lignes locales dont last_modified > _sync_meta 'last_push' (à défaut 'last_import_mysql',
+'''           l'import du premier démarrage : les lignes importées ne repartent pas vers le cloud).
 ''' RÉCEPTION : lignes du cloud dont last_modified > _sync_meta 'last_pull'.
 '''           Dans les deux sens, la version la plus récente (last_modified) l'emporte.
 '''           Les lignes reçues sont écrites triggers suspendus : elles gardent leur last_modified
@@ -153,12 +154,12 @@ Public Module SyncService
     End Function
 
     ''' <summary>
-    ''' Envoie les lignes locales modifiées depuis 'last_push' (toutes s'il n'y en a pas), dans une
+    ''' Envoie les lignes locales modifiées depuis RepereEnvoi (toutes s'il n'y en a pas), dans une
     ''' seule transaction MySQL. Une ligne du cloud n'est remplacée que si elle n'est pas plus
     ''' récente que la ligne locale.
     ''' </summary>
     Private Function Pousser(cnMy As MySqlConnection, debut As String) As Integer
-        Dim depuis = LireMeta("last_push")
+        Dim depuis = RepereEnvoi()
         Dim total As Integer = 0
         Using tx = cnMy.BeginTransaction()
             For Each table In PosteSeed.TABLES_A_DECALER
@@ -352,12 +353,12 @@ Public Module SyncService
 
     ''' <summary>Le prochain passage renvoie (et relit) toutes les lignes.</summary>
     Public Sub ResetSyncTimestamps()
-        LocalDB.ExecNonQuery("DELETE FROM _sync_meta WHERE cle IN ('last_push', 'last_pull')")
+        LocalDB.ExecNonQuery("DELETE FROM _sync_meta WHERE cle IN ('last_push', 'last_pull', 'last_import_mysql')")
     End Sub
 
     ''' <summary>Nombre de lignes locales que le prochain passage enverrait.</summary>
     Public Function CountUnsyncedLocalChanges() As Integer
-        Dim depuis = LireMeta("last_push")
+        Dim depuis = RepereEnvoi()
         Dim n As Integer = 0
         For Each table In PosteSeed.TABLES_A_DECALER
             n += CInt(LocalDB.ExecScalar($"SELECT COUNT(*) FROM {table} WHERE @d IS NULL OR last_modified > @d", LocalDB.P("@d", depuis)))
@@ -380,6 +381,11 @@ Public Module SyncService
             ' L'historique illisible n'empêche pas l'événement de fin.
         End Try
     End Sub
+
+    ''' <summary>'last_push', ou à défaut la fin de l'import du premier démarrage (DatabaseInitializer).</summary>
+    Private Function RepereEnvoi() As String
+        Return If(LireMeta("last_push"), LireMeta("last_import_mysql"))
+    End Function
 
     Private Function LireMeta(cle As String) As String
         Dim v = LocalDB.ExecScalar("SELECT valeur FROM _sync_meta WHERE cle = @c", LocalDB.P("@c", cle))

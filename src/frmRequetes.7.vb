@@ -143,14 +143,17 @@ Partial Public Class frmRequetes
             ' ImprimerPage is called once per page for as long as it sets HasMorePages to True.
             AddHandler doc.PrintPage, AddressOf ImprimerPage
             ' Sous Mono, l'aperçu laisse son contrôleur sur le document et son bouton Imprimer ne
-            ' fait rien : le contrôleur est remis après chaque rendu et ce bouton imprime ici.
+            ' fait rien : ce bouton remet le contrôleur d'impression et imprime ici.
             Dim controleur = doc.PrintController
-            AddHandler doc.EndPrint, Sub(s, ev) doc.PrintController = controleur
 
             Using preview As New PrintPreviewDialog()
                 If ImpressionHelper.SousMonoLinux Then
                     AddHandler preview.Controls.OfType(Of ToolBar)().First().ButtonClick,
-                        Sub(s, ev) If 0.Equals(ev.Button.Tag) Then doc.Print()
+                        Sub(s, ev)
+                            If Not 0.Equals(ev.Button.Tag) Then Return
+                            doc.PrintController = controleur
+                            doc.Print()
+                        End Sub
                 End If
                 preview.Document = doc
                 preview.WindowState = FormWindowState.Maximized

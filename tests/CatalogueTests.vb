@@ -53,6 +53,7 @@ Public Class CatalogueTests
             ' Le produit reste à l'écran : un second enregistrement le modifie, sans doublon.
             prod.nudPrixVente.Value = 3750
             prod.btnEnregistrer.PerformClick()
+            Assert.Equal("ID: " & id, prod.lblIdVal.Text)
             Assert.Equal(3750D, CDec(Valeur("SELECT prix_vente FROM produits WHERE id_produit = @id", id)))
             Assert.Equal(12D, CDec(Valeur("SELECT stock_actuel FROM produits WHERE id_produit = @id", id)))
 

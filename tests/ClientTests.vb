@@ -3,7 +3,8 @@ Imports System.Threading
 ''' <summary>FrmClient as FrmRechercheClient opens it: create, find and select, edit, refuse a nameless client.</summary>
 Public Class ClientTests
 
-    ' Un client créé par FrmClient est trouvé par la recherche et choisi pour une vente.
+    ' Client (menu de Form1) → « Nouveau » : l'écran de gestion reste ouvert sur le client créé,
+    ' que la recherche d'une vente trouve et choisit ensuite.
     <Fact>
     Public Sub NouveauClient_TrouveParLaRecherche_EtSelectionnePourLaVente()
         TestSupport.PreparerBase()
@@ -11,16 +12,22 @@ Public Class ClientTests
         ' Un autre client, pour que la liste non filtrée en montre plus d'un.
         TestSupport.Exec("INSERT INTO clients (nom) VALUES ('Zongo')")
         Dim id As Integer
-        Using frm As New FrmClient With {.ClientId = 0}
-            frm.Show()
-            Ctl(Of TextBox)(frm, "txtNom").Text = nom
-            Ctl(Of TextBox)(frm, "txtTelephone").Text = "70000000"
-            Ctl(Of NumericUpDown)(frm, "nudPlafond").Value = 50000D
-            Ctl(Of Button)(frm, "btnEnregistrer").PerformClick()
-            Assert.Equal(DialogResult.OK, frm.DialogResult)
-            id = frm.ClientId
+        Using dlg As New DialoguesAuto, f As New Form1()
+            Dim gestion = Ouvrir(Of FrmRechercheClient)(f, "IconButtonClient")
+            Assert.Equal("Gestion des Clients", gestion.Text)
+            dlg.Fenetre = Sub(frm)
+                              Ctl(Of TextBox)(frm, "txtNom").Text = nom
+                              Ctl(Of TextBox)(frm, "txtTelephone").Text = "70000000"
+                              Ctl(Of NumericUpDown)(frm, "nudPlafond").Value = 50000D
+                              Ctl(Of Button)(frm, "btnEnregistrer").PerformClick()
+                          End Sub
+            Ctl(Of Button)(gestion, "btnNouveau").PerformClick()
+            Assert.Same(gestion, f.PnlContent.Controls(0))
+            Assert.False(gestion.IsDisposed)
+            id = gestion.ClientSelectionne.Id
+            Assert.Equal(id, CType(Ctl(Of ListView)(gestion, "lstClients").SelectedItems(0).Tag, ClientInfo).Id)
         End Using
-        Assert.True(id > 0)
+        Assert.Equal(nom, CStr(TestSupport.Scalar("SELECT nom FROM clients WHERE id_client = @id", LocalDB.P("@id", id))))
 
         Using rech As New FrmRechercheClient()
             rech.Show()

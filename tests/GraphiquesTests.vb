@@ -15,8 +15,8 @@ Public Class GraphiquesTests
         TestSupport.Exec("UPDATE factures SET statut = 'annulée', is_deleted = 1 WHERE numero_facture = @n", LocalDB.P("@n", supprimee))
 
         ' Any error message is answered, so a failure ends the test instead of waiting on a dialog.
-        Using dialogues As New DialoguesAuto(), frm As New frmGraphiques()
-            frm.Show()
+        Using dialogues As New DialoguesAuto(), f As New Form1()
+            Dim frm = Ouvrir(Of frmGraphiques)(f, "btnMenuStatistiques")
             TestSupport.Ctl(Of DateTimePicker)(frm, "dtpDebut").Value = New Date(2019, 3, 1)
             TestSupport.Ctl(Of DateTimePicker)(frm, "dtpFin").Value = New Date(2019, 3, 31)
             TestSupport.Ctl(Of Button)(frm, "btnAfficher").PerformClick()
@@ -26,6 +26,15 @@ Public Class GraphiquesTests
             ' 2 000 + (3 000 − 500) = 4 500, on two days.
             Assert.Equal(2, CInt(points.Count))
             Assert.Equal(4500.0, CDbl(points(0).YValues(0)) + CDbl(points(1).YValues(0)))
+            ' Dans Form1 (texte blanc hérité), la légende du camembert reste lisible : ses libellés,
+            ' calés à droite, ont des pixels noirs (le titre est bleu nuit).
+            Dim camembert = frm.Controls.Find("chartCategories", True)(0)
+            Using image As New Bitmap(camembert.Width, camembert.Height)
+                camembert.DrawToBitmap(image, New Rectangle(Point.Empty, image.Size))
+                Dim sombres = From x In Enumerable.Range(image.Width - 30, 24), y In Enumerable.Range(0, image.Height)
+                              Let c = image.GetPixel(x, y) Where c.R < 60 AndAlso c.G < 60 AndAlso c.B < 60
+                Assert.NotEmpty(sombres)
+            End Using
             Assert.Empty(dialogues.Messages)
         End Using
     End Sub

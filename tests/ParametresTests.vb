@@ -44,6 +44,8 @@ Public Class ParametresTests
             Dim message = dlg.Messages.Single()
             Assert.StartsWith("✔ Sauvegarde réussie.", message)
             Dim copie = message.Split({vbCrLf}, StringSplitOptions.None)(3)
+            ' Le conseil nomme le dossier qui tient les sauvegardes.
+            Assert.Contains($"« {IO.Path.GetFileName(IO.Path.GetDirectoryName(copie))} »", message)
             Try
                 Using cn As New SqliteConnection($"Data Source={copie};Mode=ReadOnly;Pooling=False;Password={DbCrypto.GetOrCreateDbKey(LocalDB.DataDir)}")
                     cn.Open()

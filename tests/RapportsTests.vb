@@ -183,8 +183,8 @@ Public Class RapportsTests
         Assert.Contains(client.ToUpper(), html)
     End Sub
 
-    ' Factures d'un client : Imprimer (la grille, depuis son aperçu) puis Imprimer ses factures
-    ' (une page par facture) arrivent à l'imprimante.
+    ' Factures d'un client : Imprimer (la grille, son aperçu montre la page, sans message d'erreur,
+    ' et son bouton imprime) puis Imprimer ses factures (une page par facture) arrivent à l'imprimante.
     <Fact>
     Public Sub ImpressionsGrilleEtFacturesClient_ArriventALImprimante()
         PreparerBase()
@@ -194,9 +194,17 @@ Public Class RapportsTests
         Dim numeros = {VendreA(code, 1, client), VendreA(code, 2, client)}
         Dim dossier = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "PDF")
         Dim avant = If(Directory.Exists(dossier), Directory.GetFiles(dossier), {})
+        Dim pagesApercu = 0, messagesApercu As New List(Of String)
         Using dlg As New DialoguesAuto
             dlg.Fenetre = Sub(f)
                               If TypeOf f Is PrintPreviewDialog Then
+                                  ' Rendu de l'aperçu ; un message qu'il ouvrirait est relevé.
+                                  Using rendu As New DialoguesAuto
+                                      For i = 1 To 20 : Application.DoEvents() : Thread.Sleep(20) : Next
+                                      messagesApercu.AddRange(rendu.Messages)
+                                  End Using
+                                  ' Pages rendues par l'aperçu de Mono (champ privé de son contrôle).
+                                  pagesApercu = If(Champ(Of Printing.PreviewPageInfo())(DirectCast(f, PrintPreviewDialog).PrintPreviewControl, "page_infos")?.Length, 0)
                                   Dim barre = f.Controls.OfType(Of ToolBar)().First()
                                   Appeler(barre, "OnButtonClick", New ToolBarButtonClickEventArgs(barre.Buttons.Cast(Of ToolBarButton)().First(Function(b) b.ToolTipText = "Print")))
                                   f.Close()
@@ -209,7 +217,10 @@ Public Class RapportsTests
                             frm.btnImprimer.PerformClick()
                             Bouton(frm, "Imprimer ses factures").PerformClick()
                         End Sub)
-            Assert.Contains(dlg.Messages, Function(t) t.StartsWith("2 facture(s) envoyée(s) à l'imprimante"))
+            Assert.Empty(messagesApercu)
+            Assert.Equal(1, pagesApercu)
+            Assert.Collection(dlg.Messages, Sub(t) Assert.StartsWith("Imprimer les 2 facture(s)", t),
+                              Sub(t) Assert.StartsWith("2 facture(s) envoyée(s) à l'imprimante", t))
         End Using
         ' cups-pdf writes each job a moment later.
         Dim textes As New List(Of String)

@@ -224,15 +224,47 @@ Public Class SyncTests
         TestSupport.Exec("UPDATE factures SET remise = 50, montant_ttc = montant_ttc - 50 WHERE id_facture = @id", LocalDB.P("@id", idFacture))
         Assert.True((Await Synchroniser()).ok)
 
+        DemarrerSurBaseVide()
+
+        Assert.Equal(8.0, Stock(idProduit))
+        Assert.Equal(250.0, CDbl(TestSupport.Scalar("SELECT montant_ttc FROM factures WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
+        Assert.Equal(2.0, CDbl(TestSupport.Scalar("SELECT quantite FROM lignes_facture WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
+    End Function
+
+    ''' <summary>Nouveau poste : base locale absente, le démarrage la crée et importe le cloud.</summary>
+    Private Shared Sub DemarrerSurBaseVide()
         SqliteConnection.ClearAllPools()
         For Each f In IO.Directory.GetFiles(IO.Path.GetDirectoryName(LocalDB.DbPath), IO.Path.GetFileName(LocalDB.DbPath) & "*")
             IO.File.Delete(f)
         Next
         DatabaseInitializer.Initialize()
+    End Sub
 
-        Assert.Equal(8.0, Stock(idProduit))
-        Assert.Equal(250.0, CDbl(TestSupport.Scalar("SELECT montant_ttc FROM factures WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
-        Assert.Equal(2.0, CDbl(TestSupport.Scalar("SELECT quantite FROM lignes_facture WHERE id_facture = @id", LocalDB.P("@id", idFacture))))
+    ' L'import garde chaque colonne (produit au m² lié à son consommable, ligne supprimée), et la
+    ' première synchronisation du nouveau poste n'envoie rien : la ligne du cloud reste la même.
+    <Fact>
+    Public Async Function PremierDemarrage_GardeLesColonnes_EtNeRenvoieRienAuCloud() As Task
+        TestSupport.Exec("INSERT INTO consommables (nom, largeur_rouleau) VALUES ('Bâche 440 g', 3.2)")
+        Dim idConso = CLng(TestSupport.Scalar("SELECT MAX(id_consommable) FROM consommables"))
+        Dim idProduit = NouveauProduit(0)
+        TestSupport.Exec("UPDATE produits SET type_produit = 'service_m2', prix_m2 = 5000, id_consommable = @c WHERE id_produit = @id",
+                         LocalDB.P("@c", idConso), LocalDB.P("@id", idProduit))
+        Dim idSupprime = NouveauProduit(1)
+        TestSupport.Exec("UPDATE produits SET is_deleted = 1 WHERE id_produit = @id", LocalDB.P("@id", idSupprime))
+        Assert.True((Await Synchroniser()).ok)
+        Dim ligneCloud = Function() Cloud("SELECT CONCAT_WS('|', type_produit, prix_m2, id_consommable, last_modified) FROM produits WHERE id_produit = @0", idProduit)
+        Dim avant = ligneCloud()
+
+        DemarrerSurBaseVide()
+
+        Dim produit = LocalDB.ExecDataTable("SELECT type_produit, prix_m2, id_consommable FROM produits WHERE id_produit = @id", LocalDB.P("@id", idProduit)).Rows(0)
+        Assert.Equal({"service_m2", "5000", idConso.ToString()}, produit.ItemArray.Select(Function(v) Convert.ToString(v)).ToArray())
+        Assert.Equal(3.2, CDbl(TestSupport.Scalar("SELECT largeur_rouleau FROM consommables WHERE id_consommable = @id", LocalDB.P("@id", idConso))))
+        Assert.Equal(1L, CLng(TestSupport.Scalar("SELECT is_deleted FROM produits WHERE id_produit = @id", LocalDB.P("@id", idSupprime))))
+        Dim fin = Await Synchroniser()
+        Assert.True(fin.ok, fin.message)
+        Assert.Equal(0, fin.pushed)
+        Assert.Equal(avant, ligneCloud())
     End Function
 
     ''' <summary>

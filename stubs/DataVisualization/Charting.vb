@@ -331,7 +331,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
                 x0 = zone.X : y0 = zone.Bottom - lignes * h
                 zone = New Rectangle(zone.X, zone.Y, zone.Width, zone.Height - lignes * h - 4)
             End If
-            Using b As New SolidBrush(ForeColor)
+            ' Texte de la légende dans sa propre couleur (noire), pas dans le ForeColor du graphique
+            ' hérité de son conteneur (blanc dans Form1).
+            Using b As New SolidBrush(Color.Black)
                 For i = 0 To elements.Count - 1
                     Dim x = x0, y = y0 + i * h
                     If Not aDroite Then
