@@ -13,8 +13,8 @@ Public Module BoutiqueInfoModule
         If _cache IsNot Nothing Then Return _cache
 
         Dim b As New BoutiqueInfo
-        ' If the query fails, the fields keep their defaults and this object is still cached, so
-        ' the database is not read again until Invalider is called.
+        ' If the query fails, the fields keep their defaults and this object is returned without
+        ' being cached, so the database is read again on the next call.
         Try
             Dim dt = DBConfig.ExecDataTable("SELECT * FROM boutique_info WHERE id = 1 LIMIT 1", Nothing)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
@@ -36,6 +36,7 @@ Public Module BoutiqueInfoModule
 
             End If
         Catch
+            Return b
         End Try
 
         _cache = b
