@@ -36,8 +36,8 @@ Public Module CaisseManager
     ' True si le multi-caisse est actif.
     ' Résultat mis en cache ; InvaliderCache() le recharge.
     Public Function ModeMultiCaisse() As Boolean
-        ' The cache is filled even when the read fails, so an error keeps the mode off until
-        ' InvaliderCache is called.
+        ' The cache is filled only when the read succeeds, so a failed read is tried again on the
+        ' next call.
         If _modeCache.HasValue Then Return _modeCache.Value
 
         Dim actif As Boolean = False
@@ -49,6 +49,7 @@ Public Module CaisseManager
                 actif = Convert.ToInt32(v) = 1
             End If
         Catch
+            Return False
         End Try
         _modeCache = actif
         Return actif
