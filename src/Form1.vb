@@ -103,13 +103,21 @@ Public Class Form1
 
         ' Garde-fou avant de traiter le nouveau formulaire
         If childForm.IsDisposed Then
+            If ancienFormulaire IsNot Nothing AndAlso Not ancienFormulaire.IsDisposed Then ancienFormulaire.Dispose()
+            _affichageEnCours = False
             Exit Sub
         End If
 
         ' A hosted form stays invisible until Show is called. BringToFront puts it above anything
         ' else docked in the panel.
-        childForm.BringToFront()
-        childForm.Show()
+        Try
+            childForm.BringToFront()
+            childForm.Show()
+        Catch
+            If ancienFormulaire IsNot Nothing AndAlso Not ancienFormulaire.IsDisposed Then ancienFormulaire.Dispose()
+            _affichageEnCours = False
+            Throw
+        End Try
 
         ' Reset complet des contraintes internes du form enfant
         childForm.WindowState = FormWindowState.Normal
@@ -275,6 +283,10 @@ Public Class Form1
                 DefinirAccesModule(btnMenuDepenses, estGerant)
                 DefinirAccesModule(btnMenuStatistiques, estGerant)   ' Gérant voit les stats, pas l'imprimeur
                 DefinirAccesModule(btnMenuSync, estGerant)
+                If estGerant AndAlso Not SyncService.IsSyncEnabled Then
+                    btnMenuSync.ForeColor = Color.FromArgb(80, 90, 110)
+                    btnMenuSync.IconColor = Color.FromArgb(80, 90, 110)
+                End If
                 ' ── Admin uniquement ────────────────────────────────────
                 DefinirAccesModule(btnMenuParametres, estAdmin)      ' Gerant n'a PAS accès aux paramètres
                 DefinirAccesModule(btnMenuUtilisateurs, estAdmin)
