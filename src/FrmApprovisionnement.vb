@@ -607,6 +607,8 @@ Public Class FrmApprovisionnement
         Dim totalGeneral As Decimal = 0D
         ' The header total is rebuilt from the lines here rather than read from lblTotal.
         For Each row As DataRow In _lignes.Rows : totalGeneral += CDec(row("montant_total")) : Next
+        Dim approIdAvant As Integer = _approId
+        Dim modeEditionAvant As Boolean = _modeEdition
 
         Try
             ' The header and all its lines go through one transaction on one connection. Any
@@ -697,6 +699,7 @@ Public Class FrmApprovisionnement
                     Catch ex As Exception
                         ' The rollback undoes the partial writes. Rethrowing sends the error to
                         ' the outer Catch, which reports it and returns False.
+                        _approId = approIdAvant : _modeEdition = modeEditionAvant
                         tx.Rollback() : Throw
                     End Try
                 End Using
@@ -715,7 +718,7 @@ Public Class FrmApprovisionnement
     ' ══════════════════════════════════════════════════════════════
     Private Sub btnReceptionner_Click(sender As Object, e As EventArgs) Handles btnReceptionner.Click
         ' ── D'abord s'assurer que c'est sauvegardé ──────────────────────
-        If _approId = 0 AndAlso Not EnregistrerBon() Then Exit Sub
+        If (_approId = 0 OrElse btnEnregistrer.Enabled) AndAlso Not EnregistrerBon() Then Exit Sub
 
         ' ── Vérifier que ce n'est pas déjà réceptionné ───────────────────
         Try
@@ -912,11 +915,12 @@ Public Class FrmApprovisionnement
                 ' Valeur de date invalide en base : date affichée inchangée
             End Try
 
-            ' A NULL supplier skips this search, so the combo keeps whatever it showed before.
+            ' A NULL supplier skips this search, so the combo shows the placeholder.
+            If cboFournisseur.Items.Count > 0 Then cboFournisseur.SelectedIndex = 0
             If Not r.IsNull("id_fournisseur") Then
                 Dim idF = CInt(r("id_fournisseur"))
                 ' The combo lists only non-deleted suppliers, so an order whose supplier is
-                ' deleted finds no match and leaves the selection unchanged.
+                ' deleted finds no match and leaves the placeholder selected.
                 For i = 0 To cboFournisseur.Items.Count - 1
                     Dim drv = TryCast(cboFournisseur.Items(i), DataRowView)
                     If drv IsNot Nothing AndAlso CInt(drv("id_fournisseur")) = idF Then
@@ -1012,7 +1016,7 @@ Public Class FrmApprovisionnement
     ''' </summary>
     Private Sub FrmApprovisionnement_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
-            Case Keys.F2 : btnEnregistrer_Click(Nothing, EventArgs.Empty)
+            Case Keys.F2 : If btnEnregistrer.Enabled Then btnEnregistrer_Click(Nothing, EventArgs.Empty)
             Case Keys.F3 : btnNouveau_Click(Nothing, EventArgs.Empty)
             Case Keys.F4 : btnReceptionner_Click(Nothing, EventArgs.Empty)
             Case Keys.F5 : ChargerHistorique()
