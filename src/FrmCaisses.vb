@@ -286,9 +286,11 @@ Public Class FrmCaisses
             CocherSelon(clbCategories, IdsAffectes("caisses_categories", "id_categorie", id))
             lblStatus.ForeColor = Color.FromArgb(80, 80, 110)
             lblStatus.Text = $"Caisse « {txtNom.Text} » chargée."
+            btnEnregistrer.Enabled = True
         Catch ex As Exception
             lblStatus.ForeColor = Color.FromArgb(192, 57, 43)
             lblStatus.Text = "Lecture impossible : " & ex.Message
+            btnEnregistrer.Enabled = False
         End Try
     End Sub
 
@@ -296,18 +298,15 @@ Public Class FrmCaisses
     ''' la table de liaison <paramref name="table"/>.</summary>
     Private Function IdsAffectes(table As String, colonne As String, idCaisse As Integer) As List(Of Integer)
         Dim liste As New List(Of Integer)
-        Try
-            Dim t = DBConfig.ExecDataTable(
-                $"SELECT DISTINCT {colonne} FROM {table} WHERE id_caisse = @c AND is_deleted = 0",
-                {DBConfig.P("@c", idCaisse)})
-            If t IsNot Nothing Then
-                For Each r As DataRow In t.Rows
-                    ' NULL values in the link column are skipped so CInt never sees DBNull.
-                    If Not r.IsNull(colonne) Then liste.Add(CInt(r(colonne)))
-                Next
-            End If
-        Catch
-        End Try
+        Dim t = DBConfig.ExecDataTable(
+            $"SELECT DISTINCT {colonne} FROM {table} WHERE id_caisse = @c AND is_deleted = 0",
+            {DBConfig.P("@c", idCaisse)})
+        If t IsNot Nothing Then
+            For Each r As DataRow In t.Rows
+                ' NULL values in the link column are skipped so CInt never sees DBNull.
+                If Not r.IsNull(colonne) Then liste.Add(CInt(r(colonne)))
+            Next
+        End If
         Return liste
     End Function
 
@@ -328,6 +327,7 @@ Public Class FrmCaisses
         _majListe = True : dgvListe.ClearSelection() : _majListe = False
         _idCaisse = 0
         txtNom.Text = "" : txtDescription.Text = ""
+        btnEnregistrer.Enabled = True
         chkActif.Checked = True
         ' Both lists end fully unchecked: no users assigned and, by the category rule, the whole
         ' catalogue sellable.
@@ -357,6 +357,7 @@ Public Class FrmCaisses
         End If
         Try
             Dim idEnregistre As Integer
+            Dim idAvant As Integer = _idCaisse
             ' The identity row and both link tables are written in one transaction. A failure at
             ' any step rolls back all of them, so no till is saved with only part of its settings.
             Using cn = LocalDB.OpenConnection()
@@ -401,9 +402,9 @@ Public Class FrmCaisses
 
                         tx.Commit()
                     Catch
-                        ' Rolls back, then rethrows to the outer Catch, which shows the error in
-                        ' the status label and in a message box.
-                        tx.Rollback() : Throw
+                        ' Restores the previous id, rolls back, then rethrows to the outer Catch,
+                        ' which shows the error in the status label and in a message box.
+                        _idCaisse = idAvant : tx.Rollback() : Throw
                     End Try
                 End Using
             End Using
@@ -495,9 +496,12 @@ Public Class FrmCaisses
                 "SELECT COUNT(*) FROM factures WHERE id_caisse = @c AND is_deleted = 0",
                 {LocalDB.P("@c", _idCaisse)})
             ' COUNT(*) returns a number. The Nothing and DBNull checks only protect Convert from
-            ' an empty result, and a failed query leaves the count at 0.
+            ' an empty result, and a failed query stops the deletion.
             If v IsNot Nothing AndAlso Not TypeOf v Is DBNull Then nbFactures = Convert.ToInt32(v)
-        Catch
+        Catch ex As Exception
+            lblStatus.ForeColor = Color.FromArgb(192, 57, 43)
+            lblStatus.Text = "Suppression impossible : " & ex.Message
+            Return
         End Try
         ' Tills with live invoices are never flagged as deleted. The message points the user to
         ' unchecking active and saving instead.
