@@ -817,10 +817,11 @@ Public Class FrmConsommables
             Else
                 lblStatus.Text = $"✔  +{qtite.ToString("N3", culture)} {cmbUnite.Text} ajoutés au stock"
             End If
+            Dim idReappro As Integer = _idConsommable
             ChargerListe()
             ' Reloading the consumable refreshes the stock field, and replaces any unsaved edits
             ' in the panel with the stored values.
-            ChargerConsommable(_idConsommable)   ' rafraîchit le champ stock affiché
+            ChargerConsommable(idReappro)   ' rafraîchit le champ stock affiché
         Catch ex As Exception
             MessageBox.Show("Erreur réapprovisionnement : " & ex.Message, "Erreur",
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
