@@ -319,12 +319,13 @@ Partial Public Class FrmCreditClients
 
         Dim dgv = DirectCast(sender, DataGridView)
         Dim numero = (e.RowIndex + 1).ToString()
-        Dim alignement = New StringFormat()
-        alignement.Alignment = StringAlignment.Center
-        alignement.LineAlignment = StringAlignment.Center
-        Dim rectEntete = New Rectangle(e.RowBounds.Left, e.RowBounds.Top, dgv.RowHeadersWidth, e.RowBounds.Height)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(245, 247, 254)), rectEntete)
-        e.Graphics.DrawString(numero, dgv.Font, New SolidBrush(CouleurEntete), rectEntete, alignement)
+        Using alignement = New StringFormat(), brosseFond = New SolidBrush(Color.FromArgb(245, 247, 254)), brosseTexte = New SolidBrush(CouleurEntete)
+            alignement.Alignment = StringAlignment.Center
+            alignement.LineAlignment = StringAlignment.Center
+            Dim rectEntete = New Rectangle(e.RowBounds.Left, e.RowBounds.Top, dgv.RowHeadersWidth, e.RowBounds.Height)
+            e.Graphics.FillRectangle(brosseFond, rectEntete)
+            e.Graphics.DrawString(numero, dgv.Font, brosseTexte, rectEntete, alignement)
+        End Using
 
     End Sub
 
@@ -628,15 +629,18 @@ Partial Public Class FrmCreditClients
         End If
 
         ' The balance is re-read from the database rather than from the grid, so the dialog limit
-        ' uses the stored value. If the query fails or finds no row, solde stays 0 and the click
-        ' ends with the already-paid message.
+        ' uses the stored value. If the query fails, an error is shown and the click ends; if it
+        ' finds no row, solde stays 0 and the click ends with the already-paid message.
         Dim solde As Decimal = 0
         Try
             Dim dtS As DataTable = DBConfig.ExecDataTable(
                 "SELECT solde_du FROM factures WHERE id_facture = @id",
                 DBConfig.P("@id", _idFactureSelectionnee))
             If dtS.Rows.Count > 0 Then solde = Convert.ToDecimal(dtS.Rows(0)("solde_du"))
-        Catch
+        Catch ex As Exception
+            MessageBox.Show("Erreur lors de la lecture du solde : " & ex.Message,
+                            "Erreur", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
         End Try
 
         If solde <= 0 Then
