@@ -286,18 +286,21 @@ Public Class FrmDepenses
         Dim grd = DirectCast(sender, DataGridView)
         ' RowIndex is zero-based, so the first row shows 1 and the tenth shows 10.
         Dim index As String = (e.RowIndex + 1).ToString()
-        Dim sf As New StringFormat With {
+        Using sf As New StringFormat With {
         .Alignment = StringAlignment.Center,
         .LineAlignment = StringAlignment.Center
-    }
+    },
+              fondBrush As New SolidBrush(Color.FromArgb(245, 247, 254)),
+              texteBrush As New SolidBrush(CouleurEntete)
         Dim headerBounds As New Rectangle(
         e.RowBounds.Left, e.RowBounds.Top,
         grd.RowHeadersWidth, e.RowBounds.Height
     )
         ' The header cell is filled with the same colour as the row-header style before drawing,
         ' which hides any default glyph under the number.
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(245, 247, 254)), headerBounds)
-        e.Graphics.DrawString(index, grd.Font, New SolidBrush(CouleurEntete), headerBounds, sf)
+        e.Graphics.FillRectangle(fondBrush, headerBounds)
+        e.Graphics.DrawString(index, grd.Font, texteBrush, headerBounds, sf)
+        End Using
     End Sub
 
     ' ════════════════════════════════════════════════════════════════════════
