@@ -680,6 +680,7 @@ Partial Public Class FrmDevis : Inherits Form
 
         Try
             Dim numero As String = ""
+            Dim idAvant As Integer = _idDevisCourant
             ' The connection and transaction are disposed by the Using blocks. The inner Catch
             ' rolls back and rethrows, so the outer Catch shows a single error and no partial
             ' quote remains in the database.
@@ -779,6 +780,7 @@ Partial Public Class FrmDevis : Inherits Form
                         Next
                         tx.Commit()
                     Catch
+                        _idDevisCourant = idAvant
                         Try : tx.Rollback() : Catch : End Try : Throw
                     End Try
                 End Using
