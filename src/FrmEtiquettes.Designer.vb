@@ -158,10 +158,10 @@ Partial Class FrmEtiquettes
         'pnlDroite
         '
         Me.pnlDroite.BackColor = System.Drawing.Color.FromArgb(248, 249, 252)
+        Me.pnlDroite.Controls.Add(Me.pnlPreview)
         Me.pnlDroite.Controls.Add(Me.pnlInfo)
         Me.pnlDroite.Controls.Add(Me.pnlBoutons)
         Me.pnlDroite.Controls.Add(Me.pnlOptions)
-        Me.pnlDroite.Controls.Add(Me.pnlPreview)
         Me.pnlDroite.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlDroite.Name = "pnlDroite"
         Me.pnlDroite.Padding = New System.Windows.Forms.Padding(12, 0, 0, 0)
