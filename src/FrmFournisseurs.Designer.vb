@@ -79,7 +79,7 @@ Partial Class FrmFournisseurs
         Me.lblCopyright.AutoSize = True
         Me.lblCopyright.Font = New System.Drawing.Font("Segoe UI", 8.0!)
         Me.lblCopyright.ForeColor = System.Drawing.Color.FromArgb(100, 116, 139)
-        Me.lblCopyright.Location = New System.Drawing.Point(1540, 20)
+        Me.lblCopyright.Location = New System.Drawing.Point(840, 20)
         Me.lblCopyright.Name = "lblCopyright"
         Me.lblCopyright.Size = New System.Drawing.Size(101, 13)
         Me.lblCopyright.TabIndex = 0
@@ -469,7 +469,7 @@ Partial Class FrmFournisseurs
         Me.lblIdVal.AutoSize = True
         Me.lblIdVal.Font = New System.Drawing.Font("Segoe UI", 8.0!, System.Drawing.FontStyle.Italic)
         Me.lblIdVal.ForeColor = System.Drawing.Color.FromArgb(148, 163, 184)
-        Me.lblIdVal.Location = New System.Drawing.Point(1255, 8)
+        Me.lblIdVal.Location = New System.Drawing.Point(560, 8)
         Me.lblIdVal.Name = "lblIdVal"
         Me.lblIdVal.Size = New System.Drawing.Size(27, 13)
         Me.lblIdVal.TabIndex = 1
