@@ -224,11 +224,11 @@ Public Class FrmParametresBoutique
     ' THEME CLAIR
     ' =========================================================================
     Private Sub AppliquerThemeClair(ctrl As Control)
-        ' Matching is on the exact runtime type name, so a class derived from, say, TextBox is not
-        ' restyled, although its children still are. Panels, including the preview frame, the
-        ' vertical separator and the info boxes, take the same background as the form, replacing
-        ' their designer colours.
-        Select Case ctrl.GetType().Name
+        ' Matching is on the exact runtime type name, forms aside, so a class derived from, say,
+        ' TextBox is not restyled, although its children still are. Panels, including the preview
+        ' frame, the vertical separator and the info boxes, take the same background as the form,
+        ' replacing their designer colours.
+        Select Case If(TypeOf ctrl Is Form, "Form", ctrl.GetType().Name)
             Case "Form", "Panel", "TabPage", "TabControl", "GroupBox"
                 ctrl.BackColor = Color.FromArgb(245, 247, 254)
                 ctrl.ForeColor = Color.FromArgb(30, 40, 60)
