@@ -341,7 +341,7 @@ Partial Public Class FrmRetours
     Private Sub Dgv_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs)
         Dim dgv As DataGridView = CType(sender, DataGridView)
         Dim rowIndex As String = (e.RowIndex + 1).ToString()
-        Dim centerFormat As New StringFormat With {
+        Using centerFormat As New StringFormat With {
             .Alignment = StringAlignment.Center,
             .LineAlignment = StringAlignment.Center
         }
@@ -349,8 +349,11 @@ Partial Public Class FrmRetours
         ' background first, which covers anything the grid drew there, such as the current-row
         ' marker, before the number is centred on it.
         Dim headerBounds As New Rectangle(e.RowBounds.Left, e.RowBounds.Top, dgv.RowHeadersWidth, e.RowBounds.Height)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(245, 247, 254)), headerBounds)
-        e.Graphics.DrawString(rowIndex, dgv.Font, New SolidBrush(CouleurEntete), headerBounds, centerFormat)
+        Using fondBrush As New SolidBrush(Color.FromArgb(245, 247, 254)), texteBrush As New SolidBrush(CouleurEntete)
+            e.Graphics.FillRectangle(fondBrush, headerBounds)
+            e.Graphics.DrawString(rowIndex, dgv.Font, texteBrush, headerBounds, centerFormat)
+        End Using
+        End Using
     End Sub
 
     ''' <summary>
@@ -620,7 +623,7 @@ Partial Public Class FrmRetours
         ' quantity aborts the whole confirmation, and rows left at 0 are skipped.
         Dim lignesRetour As New List(Of DataRow)
         For Each ligne As DataRow In _lignesTable.Rows
-            Dim qte = Convert.ToDecimal(ligne("QtéÀRetourner"))
+            Dim qte = If(ligne.IsNull("QtéÀRetourner"), 0D, Convert.ToDecimal(ligne("QtéÀRetourner")))
             If qte < 0D Then
                 MessageBox.Show("La quantité à retourner ne peut pas être négative (" &
                                 ligne("Produit").ToString() & ").",
