@@ -26,7 +26,9 @@ Public Class FrmSplash
         Try
             ' Clips the window to a rounded path with a 22-pixel radius, using the size the
             ' constructor set. Any exception is swallowed, so the window then stays rectangular.
-            Region = New Region(CheminArrondi(New Rectangle(0, 0, Width, Height), 22))
+            Using gp = CheminArrondi(New Rectangle(0, 0, Width, Height), 22)
+                Region = New Region(gp)
+            End Using
         Catch
         End Try
     End Sub
