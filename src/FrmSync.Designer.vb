@@ -301,8 +301,8 @@ Partial Class FrmSync
         ' PnlHistorique
         ' 
         PnlHistorique.BackColor = Color.FromArgb(CByte(13), CByte(20), CByte(38))
-        PnlHistorique.Controls.Add(lblHistTitre)
         PnlHistorique.Controls.Add(dgvHistorique)
+        PnlHistorique.Controls.Add(lblHistTitre)
         PnlHistorique.Dock = DockStyle.Top
         PnlHistorique.Height = 145
         PnlHistorique.Padding = New Padding(16, 6, 16, 6)
@@ -346,8 +346,8 @@ Partial Class FrmSync
         ' PnlLog
         ' 
         PnlLog.BackColor = Color.FromArgb(CByte(12), CByte(18), CByte(35))
-        PnlLog.Controls.Add(lblLogTitre)
         PnlLog.Controls.Add(txtLog)
+        PnlLog.Controls.Add(lblLogTitre)
         PnlLog.Controls.Add(btnEffacerLog)
         PnlLog.Dock = DockStyle.Fill
         PnlLog.Padding = New Padding(16, 6, 16, 16)
