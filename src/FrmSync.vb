@@ -359,7 +359,9 @@ Public Class FrmSync
             End Using
         End Using
         ' Each call replaces the image with a freshly drawn one.
+        Dim ancienne = picStatut.Image
         picStatut.Image = bmp
+        If ancienne IsNot Nothing Then ancienne.Dispose()
     End Sub
 
     Private Sub MettreAJourDernierSync()
