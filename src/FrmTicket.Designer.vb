@@ -227,7 +227,7 @@ Partial Class FrmTicket
         ' 
         btnFermer.Font = New Font("Microsoft Sans Serif", 9F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
         btnFermer.ImageIndex = 4
-        btnFermer.Location = New Point(210, 167)
+        btnFermer.Location = New Point(28, 167)
         btnFermer.Margin = New Padding(4, 3, 4, 3)
         btnFermer.Name = "btnFermer"
         btnFermer.Size = New Size(175, 46)
