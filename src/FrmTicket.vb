@@ -112,6 +112,10 @@ Public Class FrmTicket
         MettreAJourStatistiques()
     End Sub
 
+    Private Sub FrmTicket_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        timerStats.Stop()
+    End Sub
+
     ''' <summary>
     ''' Gives an immediate update when the preview text changes, instead of waiting for the next
     ''' timer tick.
@@ -483,6 +487,11 @@ Public Class FrmTicket
             Dim fontTitre As New Font("Segoe UI", 10, FontStyle.Bold)
             Dim fontNorm As New Font("Segoe UI", 9)
             Dim fontInfo As New Font("Segoe UI", 8, FontStyle.Italic)
+            AddHandler frm.Disposed, Sub()
+                                         fontTitre.Dispose()
+                                         fontNorm.Dispose()
+                                         fontInfo.Dispose()
+                                     End Sub
 
             Dim lblTitle As New Label() With {
                 .Text = "Sélectionnez le format de votre imprimante de caisse :",
@@ -589,10 +598,11 @@ Public Class FrmTicket
                 ps.Landscape = False
                 _taillePolice = 8.0F
 
-            ' This branch leaves PaperSize and Landscape as they already are, so the paper size
-            ' comes from earlier settings or from Page Setup.
+            ' This branch sets A4 paper (8.27 x 11.69 in) and leaves Landscape as it already is;
+            ' Page Setup may change the paper afterwards.
             Case Else
                 ' 0 ou tout autre valeur → A4
+                ps.PaperSize = New PaperSize("A4", 827, 1169)
                 ps.Margins = New Margins(59, 59, 59, 59)
                 _taillePolice = 11.0F
         End Select
