@@ -213,9 +213,9 @@ Public Class FrmTravaux
                 "       ELSE f.statut_travail END AS Statut, " &
                 "  COALESCE(strftime('%d/%m/%Y', f.date_livraison_prevue), '—') AS [Livraison prévue], " &
                 "  CASE WHEN f.statut_travail <> 'livre' AND f.date_livraison_prevue IS NOT NULL " &
-                "            AND date(f.date_livraison_prevue) < date('now') " &
+                "            AND date(f.date_livraison_prevue) < date('now','localtime') " &
                 "       THEN 'EN RETARD' " &
-                "       WHEN f.statut_travail <> 'livre' AND date(f.date_livraison_prevue) = date('now') " &
+                "       WHEN f.statut_travail <> 'livre' AND date(f.date_livraison_prevue) = date('now','localtime') " &
                 "       THEN 'À LIVRER' ELSE '' END AS Échéance, " &
                 "  f.statut_travail AS st, f.date_livraison_prevue AS dlp " &
                 "FROM factures f LEFT JOIN clients c ON c.id_client = f.id_client " &
@@ -358,7 +358,7 @@ Public Class FrmTravaux
             If dlg.ShowDialog(Me) <> DialogResult.OK Then Return
             Try
                 ' Stores only the date part as yyyy-MM-dd, so SQLite's date() in Charger compares
-                ' it directly with date('now').
+                ' it directly with date('now','localtime').
                 LocalDB.ExecNonQuery(
                     "UPDATE factures SET date_livraison_prevue = @d, " &
                     "  last_modified = strftime('%Y-%m-%dT%H:%M:%f','now') WHERE id_facture = @id",
