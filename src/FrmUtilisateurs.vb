@@ -157,10 +157,13 @@ Partial Public Class FrmUtilisateurs
     Private Sub Dgv_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs)
         Dim dgv = DirectCast(sender, DataGridView)
         Dim idx = (e.RowIndex + 1).ToString()
-        Dim fmt As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-        Dim rect As New Rectangle(e.RowBounds.Left, e.RowBounds.Top, dgv.RowHeadersWidth, e.RowBounds.Height)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(245, 247, 254)), rect)
-        e.Graphics.DrawString(idx, dgv.Font, New SolidBrush(CouleurEntete), rect, fmt)
+        Using fmt As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center},
+              fondBrush As New SolidBrush(Color.FromArgb(245, 247, 254)),
+              texteBrush As New SolidBrush(CouleurEntete)
+            Dim rect As New Rectangle(e.RowBounds.Left, e.RowBounds.Top, dgv.RowHeadersWidth, e.RowBounds.Height)
+            e.Graphics.FillRectangle(fondBrush, rect)
+            e.Graphics.DrawString(idx, dgv.Font, texteBrush, rect, fmt)
+        End Using
     End Sub
 
     ''' <summary>
