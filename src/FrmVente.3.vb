@@ -31,14 +31,17 @@ Partial Public Class FrmVente
         Dim encoursActuel As Decimal = 0D
         ' Outstanding balance is the sum of solde_du over the customer's non-deleted invoices that
         ' still owe something; COALESCE gives 0 when there are none, and any error in the query
-        ' also leaves it at 0.
+        ' cancels the credit sale.
         Try
             Dim dtE = DBConfig.ExecDataTable(
                 "SELECT COALESCE(SUM(solde_du),0) AS encours FROM factures " &
                 "WHERE id_client = @id AND is_deleted = 0 AND solde_du > 0",
                 DBConfig.P("@id", clientActuel.Id))
             If dtE.Rows.Count > 0 Then encoursActuel = Convert.ToDecimal(dtE.Rows(0)("encours"))
-        Catch
+        Catch ex As Exception
+            MessageBox.Show("Impossible de lire l'encours du client : " & ex.Message,
+                            "Vente à crédit", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         End Try
 
         ' The result starts unconfirmed and only the Validate handler replaces it, so leaving by
@@ -194,6 +197,10 @@ Partial Public Class FrmVente
             form.Controls.AddRange(New Control() {lblCl, lblTotal, lblEncours, lblPlafond,
                                                  lblAcompte, txtAcompte, lblMode, cmbMode,
                                                  chkEcheance, dtpEcheance, lblInfo, btnVal, btnAnn})
+            AddHandler form.Disposed, Sub()
+                                          police.Dispose()
+                                          polRegular.Dispose()
+                                      End Sub
             form.ShowDialog()
         End Using
 
@@ -649,12 +656,13 @@ Partial Public Class FrmVente
     End Sub
 
     Private Sub btnRechercherClient_Click(sender As Object, e As EventArgs) Handles btnRechercherClient.Click
-        Dim frm As New FrmRechercheClient()
-        ' The current customer changes only when the search dialog returns OK.
-        If frm.ShowDialog() = DialogResult.OK Then
-            clientActuel = frm.ClientSelectionne
-            AfficherClient()
-        End If
+        Using frm As New FrmRechercheClient()
+            ' The current customer changes only when the search dialog returns OK.
+            If frm.ShowDialog() = DialogResult.OK Then
+                clientActuel = frm.ClientSelectionne
+                AfficherClient()
+            End If
+        End Using
     End Sub
 
     Private Sub btnAjouterProduit_Click(sender As Object, e As EventArgs) Handles btnAjouterProduit.Click
