@@ -63,9 +63,9 @@ Public Module ImpressionHelper
         Dim nomClient As String = If(client IsNot Nothing AndAlso client.Id > 0,
             (client.Nom & " " & client.Prenom).Trim().ToUpper(),
             "CLIENT DE PASSAGE")
-        ' Names over 30 characters are cut to 30 and "..." is added; the 30 leaves room for the
+        ' Names over 30 characters are cut to 27 and "..." is added; the 30 leaves room for the
         ' 10-character "Client  : " label.
-        If nomClient.Length > W - 10 Then nomClient = nomClient.Substring(0, W - 10) & "..."
+        If nomClient.Length > W - 10 Then nomClient = nomClient.Substring(0, W - 13) & "..."
         sb.AppendLine("Client  : " & nomClient)
         sb.AppendLine(SEP)
 
