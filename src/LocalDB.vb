@@ -216,12 +216,17 @@ Public Module LocalDB
     Public Function OpenConnection() As Microsoft.Data.Sqlite.SqliteConnection
         EnsureStorageReady()
         Dim conn As New Microsoft.Data.Sqlite.SqliteConnection(ConnectionString)
-        conn.Open()
-        ' WAL mode is stored in the file, so repeating it on each open keeps the same mode.
-        Using cmd As New Microsoft.Data.Sqlite.SqliteCommand(
-            "PRAGMA journal_mode=WAL; PRAGMA foreign_keys=ON;", conn)
-            cmd.ExecuteNonQuery()
-        End Using
+        Try
+            conn.Open()
+            ' WAL mode is stored in the file, so repeating it on each open keeps the same mode.
+            Using cmd As New Microsoft.Data.Sqlite.SqliteCommand(
+                "PRAGMA journal_mode=WAL; PRAGMA foreign_keys=ON;", conn)
+                cmd.ExecuteNonQuery()
+            End Using
+        Catch
+            conn.Dispose()
+            Throw
+        End Try
         ' The caller owns the open connection and must dispose it.
         Return conn
     End Function
