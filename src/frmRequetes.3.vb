@@ -490,7 +490,7 @@ Partial Public Class frmRequetes
     Private Sub AfficherEtatProduits()
         ' The sales subquery v is aggregated before it is joined. Joining it after the stock
         ' movements would otherwise repeat each sale once per movement row. Quantite_Initiale
-        ' works backwards from the current stock over the period's movements: stock_actuel 40,
+        ' works backwards from the current stock over the movements since the period start: stock_actuel 40,
         ' entries 25, exits 12 and losses 3 give 40 − 25 + 15 = 30. Quantite_Restante is always
         ' the current stock, whatever @fin is. v.qte_vendue and v.ca are listed in the GROUP BY
         ' because they are constant for each product. Only active, non-deleted products are
@@ -511,7 +511,7 @@ Partial Public Class frmRequetes
             FROM produits p
             JOIN categories c ON p.id_categorie = c.id_categorie
             LEFT JOIN mouvements_stock m ON p.id_produit = m.id_produit
-                AND date(m.date_mouvement) BETWEEN @debut AND @fin
+                AND date(m.date_mouvement) >= @debut
             LEFT JOIN (
                 SELECT lf.id_produit,
                        CAST(SUM(lf.quantite - COALESCE(lret.qte_ret,0))    AS REAL) AS qte_vendue,
@@ -528,7 +528,7 @@ Partial Public Class frmRequetes
                      p.unite_mesure, p.stock_actuel, v.qte_vendue, v.ca
             ORDER BY Chiffre_Affaires DESC"
         ' As with the other period reports, @debut and @fin are expected to be bound by
-        ' RemplirDataGridView. Here they appear twice, once in the movement join and once in the
+        ' RemplirDataGridView. Here @debut appears twice, once in the movement join and once in the
         ' sales subquery.
         RemplirDataGridView(sql)
     End Sub
