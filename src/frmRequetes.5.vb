@@ -113,11 +113,11 @@ Partial Public Class frmRequetes
         sb.AppendLine(" <Style ss:ID=""sTotalTxt""><Font ss:Bold=""1"" ss:Color=""#FFFFFF""/><Interior ss:Color=""#1A73E8"" ss:Pattern=""Solid""/></Style>")
         sb.AppendLine("</Styles>")
 
-        ' Excel does not accept worksheet names longer than 31 characters, so the escaped report
-        ' name is cut to that length.
-        Dim nomOnglet = XmlEscape(cmbTypeRequete.Text)
+        ' Excel does not accept worksheet names longer than 31 characters or holding : \ / ? * [ ],
+        ' so those characters are replaced, the raw name is cut to that length, then escaped.
+        Dim nomOnglet = cmbTypeRequete.Text.Replace("/", "-").Replace("\", "-").Replace(":", "-").Replace("?", "").Replace("*", "").Replace("[", "(").Replace("]", ")")
         If nomOnglet.Length > 31 Then nomOnglet = nomOnglet.Substring(0, 31)
-        sb.AppendLine($"<Worksheet ss:Name=""{nomOnglet}"">")
+        sb.AppendLine($"<Worksheet ss:Name=""{XmlEscape(nomOnglet)}"">")
         sb.AppendLine("<Table ss:DefaultRowHeight=""18"">")
 
         ' Titre
@@ -169,7 +169,7 @@ Partial Public Class frmRequetes
                 ' the string the grid shows. NumberStyles.Any also accepts separators and currency
                 ' symbols in the raw text.
                 If alignDroite AndAlso valeur IsNot Nothing AndAlso valeur IsNot DBNull.Value _
-                   AndAlso Double.TryParse(valeur.ToString(), Globalization.NumberStyles.Any,
+                   AndAlso Double.TryParse(Convert.ToString(valeur, Globalization.CultureInfo.InvariantCulture), Globalization.NumberStyles.Any,
                                            Globalization.CultureInfo.InvariantCulture, d) Then
                     Dim sn = If(estPair, "sPairNum", "sImpairNum")
                     sb.Append($"<Cell ss:StyleID=""{sn}""><Data ss:Type=""Number"">{d.ToString(Globalization.CultureInfo.InvariantCulture)}</Data></Cell>")
