@@ -160,8 +160,10 @@ Partial Public Class frmRequetes
                 preview.Text = "Aperçu avant impression — BrasavanPrint"
                 Try
                     preview.ShowDialog()
-                Catch
-                    ' Aucune imprimante installée ou erreur système : on ignore silencieusement
+                Catch ex As Exception
+                    ' Aucune imprimante installée ou erreur système : l'utilisateur est informé
+                    MessageBox.Show("Impossible d'afficher l'aperçu avant impression : " & ex.Message,
+                                    "Impression", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             End Using
         End Using
@@ -202,7 +204,9 @@ Partial Public Class frmRequetes
                 gfx.DrawString("Édité le " & DateTime.Now.ToString("dd/MM/yyyy  HH:mm"), fCorps, Brushes.Gray,
                                 xBase + lineW - 200, yPos)
                 yPos += 14
-                gfx.DrawLine(New Pen(Color.FromArgb(26, 115, 232), 1.5F), xBase, yPos, xBase + lineW, yPos)
+                Using penTitre As New Pen(Color.FromArgb(26, 115, 232), 1.5F)
+                    gfx.DrawLine(penTitre, xBase, yPos, xBase + lineW, yPos)
+                End Using
                 yPos += 8
             End If
 
