@@ -340,7 +340,7 @@ Public Class frmAccueil
                  WHERE is_deleted = 0
                    AND statut_travail IN ('commande','en_production','pret')
                    AND date_livraison_prevue IS NOT NULL
-                   AND date(date_livraison_prevue) < date('now')) AS Travaux_Retard,
+                   AND date(date_livraison_prevue) < date('now','localtime')) AS Travaux_Retard,
 
                 (SELECT COUNT(*) FROM factures
                  WHERE is_deleted = 0
