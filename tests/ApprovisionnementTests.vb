@@ -50,6 +50,51 @@ Public Class ApprovisionnementTests
         End Using
     End Sub
 
+    ' Un bon sans fournisseur, rouvert après un bon qui en a un, s'enregistre sans fournisseur ; la
+    ' ligne ajoutée ensuite sans enregistrer est enregistrée par la réception, qui la met en stock.
+    <Fact>
+    Public Sub Bon_RouvertApresUnAutre_SansFournisseur_ReceptionEnregistreLesLignesAjoutees()
+        PreparerBase()
+        Dim code = Unique("APP-")
+        Dim idProd = CreerProduit(code, 1000, 5)
+        Dim idFourn = CInt(Scalar("INSERT INTO fournisseurs (nom_fournisseur) VALUES (@n) RETURNING id_fournisseur", LocalDB.P("@n", Unique("Grossiste "))))
+        Using dlg As New DialoguesAuto, f As New Form1()
+            Dim frm = Ouvrir(Of FrmApprovisionnement)(f, "btnMenuApprovisionnements")
+            Dim ajouter = Sub(qte As Integer)
+                              frm.txtRechProd.Text = code
+                              frm.btnChercherProd.PerformClick()
+                              frm.nudQteCmd.Value = qte : frm.nudQteRec.Value = qte : frm.nudPrixAchat.Value = 300
+                              frm.btnAjouterLigne.PerformClick()
+                          End Sub
+            Dim id = Function(numero As String) CInt(Scalar("SELECT id_approvisionnement FROM approvisionnements WHERE numero_appro = @n", LocalDB.P("@n", numero)))
+            Dim rouvrir = Sub(idAppro As Integer)
+                              Dim ligne = frm.dgvHistorique.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CInt(r.Cells("ID").Value) = idAppro)
+                              Appeler(frm, "dgvHistorique_CellDoubleClick", frm.dgvHistorique, New DataGridViewCellEventArgs(1, ligne.Index))
+                          End Sub
+            frm.cboFournisseur.SelectedValue = idFourn
+            ajouter(1)
+            frm.btnEnregistrer.PerformClick()
+            Dim idAvecFournisseur = id(frm.txtNumero.Text)
+            frm.btnNouveau.PerformClick()
+            ajouter(2)
+            frm.btnEnregistrer.PerformClick()
+            Dim idSans = id(frm.txtNumero.Text)
+            Dim bon = Function() CStr(Scalar("SELECT COALESCE(a.id_fournisseur, '-') || '|' || " &
+                                             "(SELECT group_concat(quantite_commandee || 'x' || quantite_recue) FROM lignes_approvisionnement WHERE id_approvisionnement = a.id_approvisionnement) " &
+                                             "FROM approvisionnements a WHERE id_approvisionnement = @id", LocalDB.P("@id", idSans)))
+
+            rouvrir(idAvecFournisseur)
+            rouvrir(idSans)
+            frm.btnEnregistrer.PerformClick()
+            Assert.Equal("-|2.0x2.0", bon())
+
+            ajouter(3)
+            frm.btnReceptionner.PerformClick()
+            Assert.Equal("-|5.0x5.0", bon())
+            Assert.Equal(10D, Stock(idProd))
+        End Using
+    End Sub
+
     ' Triggers de stock : une vente ne décompte que les articles (pas les services), et une ligne
     ' annulée rend son stock une seule fois.
     <Fact>

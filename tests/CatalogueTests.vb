@@ -76,6 +76,7 @@ Public Class CatalogueTests
         PreparerBase()
         Dim nom = Unique("Bâche ")
         Exec("INSERT INTO consommables (nom) VALUES (@n)", LocalDB.P("@n", Unique("Adhésif ")))
+        Dim nomApresReappro = ""
         Using dlg As New DialoguesAuto, f As New Form1()
             Dim prod = Ouvrir(Of Frmproduits)(f, "btnMenuProduits")
             dlg.Fenetre = Sub(w)
@@ -93,12 +94,15 @@ Public Class CatalogueTests
                                                                                   End Sub}
                                   Champ(Of Button)(w, "btnReappro").PerformClick()
                               End Using
+                              nomApresReappro = Champ(Of TextBox)(w, "txtNom").Text
                               w.Close()
                           End Sub
             prod.btnGererConsommables.PerformClick()
 
             Dim id = CInt(Scalar("SELECT id_consommable FROM consommables WHERE nom = @n", LocalDB.P("@n", nom)))
             Assert.Equal(420D, CDec(Valeur("SELECT stock_actuel FROM consommables WHERE id_consommable = @id", id)))
+            ' La fiche reste sur le consommable réapprovisionné.
+            Assert.Equal(nom, nomApresReappro)
             Assert.Equal("320/100/420", CStr(Valeur("SELECT group_concat(quantite || '/' || stock_avant || '/' || stock_apres) FROM mouvements_consommable WHERE id_consommable = @id", id)).Replace(".0", ""))
             ' Retour aux produits : le nouveau consommable se choisit pour un service.
             Assert.Contains(prod.cmbConsommable.Items.Cast(Of DataRowView)(), Function(r) CStr(r("libelle")).StartsWith(nom))

@@ -180,6 +180,15 @@ Public Class ImpressionTests
         Assert.Contains("<div class=""ticket"">" & Environment.NewLine & Net.WebUtility.HtmlEncode(txt), File.ReadAllText(Path.Combine(dossier, "ticket.html")))
     End Sub
 
+    ' Un nom de client de plus de 30 caractères est coupé : sa ligne tient dans les 40 colonnes du ticket.
+    <Fact>
+    Public Sub Ticket_NomDeClientLong_TientDansLaLargeur()
+        Dim client As New ClientInfo With {.Id = 1, .Nom = "Ouedraogo-Sawadogo", .Prenom = "Marie-Françoise"}
+        Dim texte = ImpressionHelper.GenererTicketTexte(New BoutiqueInfo, DateTime.Now, "F-1", client, New List(Of LignePanier),
+                                                       0, 0, 0, "espèces", 0, 0, False, 0, Nothing)
+        Assert.Contains("Client  : OUEDRAOGO-SAWADOGO MARIE-FR..." & Environment.NewLine, texte)
+    End Sub
+
     <Fact>
     Public Sub FactureA4_ApresUneVente_ImprimeeEntiereEtExporteeEnHtmlAvecQr()
         PreparerBase()

@@ -98,6 +98,38 @@ Public Class RapportsTests
         Assert.Contains(lignes, Function(l) l.Contains(";" & numero & "; ;1;3000;0;3000;payée;carte"))
     End Sub
 
+    ' État des produits sur une période close hier : le stock initial compte la vente faite depuis.
+    ' Exporté en Excel sous la culture française, un stock restant de 9,5 reste 9.5.
+    <Fact>
+    Public Sub EtatDesProduits_PeriodePassee_EtExportExcelEnFrancais()
+        PreparerBase()
+        Dim code = Unique("RP-ETAT-")
+        CreerProduit(code, 1500, 10.5D)
+        VendreA(code, 1)
+        Dim chemin = Path.Combine(Path.GetTempPath(), Unique("etat") & ".xls")
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Using dlg As New DialoguesAuto With {.Fenetre = Sub(f) EnregistrerSous(f, chemin)}
+            SurRapports(Sub(frm)
+                            Dim ligne = Function() frm.dgvResultats.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("Code").Value) = code)
+                            frm.dtpDateFin.Value = DateTime.Today.AddDays(-1)
+                            Executer(frm, 16, code)
+                            Assert.Equal(10.5D, CDec(ligne().Cells("Quantite_Initiale").Value))
+                            frm.dtpDateFin.Value = DateTime.Today
+                            Executer(frm, 16, code)
+                            Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("fr-FR")
+                            Try
+                                frm.btnExporterExcel.PerformClick()
+                            Finally
+                                Thread.CurrentThread.CurrentCulture = culture
+                            End Try
+                        End Sub)
+            Assert.Contains(dlg.Messages, Function(m) m.StartsWith("Export réussi"))
+        End Using
+        Dim xml = File.ReadAllText(chemin)
+        File.Delete(chemin)
+        Assert.Contains("<Data ss:Type=""Number"">9.5</Data>", xml)
+    End Sub
+
     ' Supprimer (clic droit) : réservé à l'administrateur et au gérant ; la vente supprimée
     ' rend son stock une fois, perd son paiement et sort des rapports.
     <Fact>

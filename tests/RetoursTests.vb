@@ -34,6 +34,12 @@ Public Class RetoursTests
                                                    DevisTests.Trouver(Of Button)(f, "Save").PerformClick()
                                                End Sub)
             Dim frm = DevisTests.Ecran(Of FrmRetours)(main, main.btnMenuRetours)
+            ' Une quantité effacée compte pour zéro : le retour demande une quantité.
+            Champ(Of TextBox)(frm, "txtRecherche").Text = numero
+            Champ(Of Button)(frm, "btnRechercher").PerformClick()
+            Champ(Of DataGridView)(frm, "dgvLignes").Rows(0).Cells("QtéÀRetourner").Value = DBNull.Value
+            Champ(Of Button)(frm, "btnValider").PerformClick()
+            Assert.Contains("Veuillez saisir au moins une quantité à retourner.", dlg.Messages)
             Retourner(frm, numero, 1, "Espèces")
             Dim v = Vente(code)
             Assert.Equal(10D, CDec(v("stock_actuel")))
