@@ -136,7 +136,7 @@ Partial Class FrmApprovisionnement
         Me.tblChamps.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30.0!))
         Me.tblChamps.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.tblChamps.TabIndex = 0
-        Dim ___w, ___h As Integer
+        Dim largeurBouton, hauteurBouton As Integer
         '
         'Libellés des champs
         '
@@ -223,8 +223,8 @@ Partial Class FrmApprovisionnement
         Me.pnlBoutons.Height = 255
         Me.pnlBoutons.Name = "pnlBoutons"
         Me.pnlBoutons.Padding = New System.Windows.Forms.Padding(10)
-        ___w = 268
-        ___h = 42
+        largeurBouton = 268
+        hauteurBouton = 42
         '
         'btnNouveau
         '
@@ -235,7 +235,7 @@ Partial Class FrmApprovisionnement
         Me.btnNouveau.ForeColor = System.Drawing.Color.White
         Me.btnNouveau.Location = New System.Drawing.Point(10, 10)
         Me.btnNouveau.Name = "btnNouveau"
-        Me.btnNouveau.Size = New System.Drawing.Size(___w, ___h)
+        Me.btnNouveau.Size = New System.Drawing.Size(largeurBouton, hauteurBouton)
         Me.btnNouveau.TabIndex = 0
         Me.btnNouveau.Text = "✚  Nouveau bon"
         Me.btnNouveau.UseVisualStyleBackColor = False
@@ -249,7 +249,7 @@ Partial Class FrmApprovisionnement
         Me.btnEnregistrer.ForeColor = System.Drawing.Color.White
         Me.btnEnregistrer.Location = New System.Drawing.Point(10, 60)
         Me.btnEnregistrer.Name = "btnEnregistrer"
-        Me.btnEnregistrer.Size = New System.Drawing.Size(___w, ___h)
+        Me.btnEnregistrer.Size = New System.Drawing.Size(largeurBouton, hauteurBouton)
         Me.btnEnregistrer.TabIndex = 1
         Me.btnEnregistrer.Text = "💾  Enregistrer (Brouillon)"
         Me.btnEnregistrer.UseVisualStyleBackColor = False
@@ -263,7 +263,7 @@ Partial Class FrmApprovisionnement
         Me.btnReceptionner.ForeColor = System.Drawing.Color.White
         Me.btnReceptionner.Location = New System.Drawing.Point(10, 110)
         Me.btnReceptionner.Name = "btnReceptionner"
-        Me.btnReceptionner.Size = New System.Drawing.Size(___w, ___h)
+        Me.btnReceptionner.Size = New System.Drawing.Size(largeurBouton, hauteurBouton)
         Me.btnReceptionner.TabIndex = 2
         Me.btnReceptionner.Text = "✔  Réceptionner le stock"
         Me.btnReceptionner.UseVisualStyleBackColor = False
@@ -277,7 +277,7 @@ Partial Class FrmApprovisionnement
         Me.btnSupprimerLigne.ForeColor = System.Drawing.Color.White
         Me.btnSupprimerLigne.Location = New System.Drawing.Point(10, 160)
         Me.btnSupprimerLigne.Name = "btnSupprimerLigne"
-        Me.btnSupprimerLigne.Size = New System.Drawing.Size(___w, ___h)
+        Me.btnSupprimerLigne.Size = New System.Drawing.Size(largeurBouton, hauteurBouton)
         Me.btnSupprimerLigne.TabIndex = 3
         Me.btnSupprimerLigne.Text = "✖  Retirer la ligne sélectionnée"
         Me.btnSupprimerLigne.UseVisualStyleBackColor = False
@@ -291,7 +291,7 @@ Partial Class FrmApprovisionnement
         Me.btnFermer.ForeColor = System.Drawing.Color.White
         Me.btnFermer.Location = New System.Drawing.Point(10, 205)
         Me.btnFermer.Name = "btnFermer"
-        Me.btnFermer.Size = New System.Drawing.Size(___w, ___h)
+        Me.btnFermer.Size = New System.Drawing.Size(largeurBouton, hauteurBouton)
         Me.btnFermer.TabIndex = 4
         Me.btnFermer.Text = "✕  Fermer"
         Me.btnFermer.UseVisualStyleBackColor = False
