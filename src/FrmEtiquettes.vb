@@ -79,8 +79,9 @@ Public Class FrmEtiquettes
         ' With a blank code it returns before disposing anything, so the previous bitmap and
         ' button states stay as they were.
         If String.IsNullOrWhiteSpace(_codeProduitSelectionne) Then Return
-        ' The old bitmap is disposed before a new one is made. The PictureBox still points at it
-        ' until the assignment below replaces it.
+        ' The old bitmap is disposed before a new one is made. The PictureBox lets go of it first,
+        ' as a warning below lets the preview repaint.
+        picPreview.Image = Nothing
         _bmpPreview?.Dispose() : _bmpPreview = Nothing
 
         If rbQRCode.Checked Then

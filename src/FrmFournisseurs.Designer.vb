@@ -169,7 +169,7 @@ Partial Class FrmFournisseurs
         Me.btnRechercher.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnRechercher.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnRechercher.ForeColor = System.Drawing.Color.White
-        Me.btnRechercher.Location = New System.Drawing.Point(392, 9)
+        Me.btnRechercher.Location = New System.Drawing.Point(244, 9)
         Me.btnRechercher.Name = "btnRechercher"
         Me.btnRechercher.Size = New System.Drawing.Size(90, 27)
         Me.btnRechercher.TabIndex = 0
@@ -182,7 +182,7 @@ Partial Class FrmFournisseurs
         Me.txtRecherche.Location = New System.Drawing.Point(100, 10)
         Me.txtRecherche.Name = "txtRecherche"
         Me.txtRecherche.AccessibleDescription = "Nom du fournisseur..."
-        Me.txtRecherche.Size = New System.Drawing.Size(280, 25)
+        Me.txtRecherche.Size = New System.Drawing.Size(136, 25)
         Me.txtRecherche.TabIndex = 1
         '
         'lblRecherche
